@@ -55,8 +55,8 @@ Module Dialog
         Catch ex As Exception
             tryAgain = False
         Finally
-            uploadManager = Nothing
-            downloadManager = Nothing
+            Main.uploadManager = Nothing
+            Main.downloadManager = Nothing
         End Try
 
         Dim tmp As DialogResult

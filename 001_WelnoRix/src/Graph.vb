@@ -37,8 +37,8 @@ Partial Public Class Graph
     Public Sub Update()
 
         'Get actual transfer rates
-        mTransferRate(0).Add(downloadManager.TransferRate)
-        mTransferRate(1).Add(uploadManager.TransferRate)
+        mTransferRate(0).Add(Main.downloadManager.TransferRate)
+        mTransferRate(1).Add(Main.uploadManager.TransferRate)
 
         'Original intent of redraw is to mark redrawing in Update, actual redrawing on Property Buffer prevents lots of creating of unused bmp's
 

@@ -322,7 +322,7 @@ Public Class MainForm
     Private Sub tmrUpdate_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tmrUpdate.Tick
 
         ' Runs every 1000 ms (tmrUpdate.Interval).
-        graph.Update()
+        Main.graph.Update()
         DrawGraph()
         RefreshControls()
 
@@ -400,10 +400,10 @@ Public Class MainForm
         ' are used below.
         If Not loaded Then Exit Sub
 
-        If selectedTab Is btnTabDownloads And Not downloadManager Is Nothing Then
-            downloadManager.DrawGrid()
+        If selectedTab Is btnTabDownloads And Not Main.downloadManager Is Nothing Then
+            Main.downloadManager.DrawGrid()
             ' Don't let non premium users download
-            If user Is Nothing OrElse Not user.Premium Then
+            If Main.user Is Nothing OrElse Not Main.user.Premium Then
                 ' Non-premium accounts, and a missing user, get the warning panel instead of the
                 ' list and cannot add downloads.
                 pnlDownloadWarning.Top = 100
@@ -416,12 +416,12 @@ Public Class MainForm
                 btnAddDownload.Enabled = True
             End If
 
-        ElseIf selectedTab Is btnTabUploads And Not uploadManager Is Nothing Then
-            uploadManager.DrawGrid()
+        ElseIf selectedTab Is btnTabUploads And Not Main.uploadManager Is Nothing Then
+            Main.uploadManager.DrawGrid()
 
         ElseIf selectedTab Is btnTabAccount Then
 
-            Dim url As Uri = user.URL
+            Dim url As Uri = Main.user.URL
             ' Compares absolute URIs so the browser only navigates when the user's URL changes,
             ' not on every one-second timer tick.
             If userURL Is Nothing OrElse url.AbsoluteUri <> userURL.AbsoluteUri Then
@@ -429,7 +429,7 @@ Public Class MainForm
                 userURL = url
             End If
 
-            If user.Authenticating Then
+            If Main.user.Authenticating Then
 
                 btnLogin.Text = My.Resources.LoginLoggingIn
                 btnLogin.Enabled = False
@@ -448,9 +448,9 @@ Public Class MainForm
                     DoDownloads()
                 End If
 
-                If user.Authenticated Then
+                If Main.user.Authenticated Then
 
-                    lblLoggedIn.Text = String.Format(My.Resources.LoginLoggedIn, user.UserName)
+                    lblLoggedIn.Text = String.Format(My.Resources.LoginLoggedIn, Main.user.UserName)
                     ' The logout bar takes the place of the login row.
                     tblLogout.Top = pnlLogin.Top
 
@@ -491,10 +491,10 @@ Public Class MainForm
             ' The graph is painted directly onto the form at (400, 35), sized to the client width
             ' minus 440 and 42 px high. Example: a client width of 800 gives a 360 px graph.
             ' Errors are ignored so a failed paint does not stop the tick.
-            graph.Width = ClientSize.Width - 440
-            graph.Height = 42
+            Main.graph.Width = ClientSize.Width - 440
+            Main.graph.Height = 42
 
-            g.DrawImage(graph.Buffer, 400, 35)
+            g.DrawImage(Main.graph.Buffer, 400, 35)
 
         Catch ex As Exception
         End Try
@@ -506,7 +506,7 @@ Public Class MainForm
     Private Sub lstUpload_Context(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lstUpload.Context
         Try
 
-            uploadManager.GetGridContext.Show(CType(sender, Control), New Point(e.X, e.Y))
+            Main.uploadManager.GetGridContext.Show(CType(sender, Control), New Point(e.X, e.Y))
 
         Catch ex As Exception
         End Try
@@ -524,15 +524,15 @@ Public Class MainForm
 
             ' All dropped paths go to the manager in one call, and any failure reports a single
             ' file-open error.
-            uploadManager.CreateUpload(paths, Nothing, Nothing, Nothing, 0, True)
+            Main.uploadManager.CreateUpload(paths, Nothing, Nothing, Nothing, 0, True)
         Catch ex As Exception
             Dialog.ShowError(My.Resources.UploadErrorFileOpen, CustomDialog.CustomDialogStyle.OkOnly, Me)
         End Try
 
     End Sub
     Private Sub lstUpload_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles lstUpload.KeyDown
-        If e.KeyCode = Keys.Delete AndAlso Not uploadManager Is Nothing Then
-            uploadManager.GridContextRemoveAllClick(sender, e)
+        If e.KeyCode = Keys.Delete AndAlso Not Main.uploadManager Is Nothing Then
+            Main.uploadManager.GridContextRemoveAllClick(sender, e)
         End If
     End Sub
     Private Sub btnAddUpload_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnAddUpload.Click
@@ -553,13 +553,27 @@ Public Class MainForm
         mnu.Show(btnSortUpload, New Point(15, btnSortUpload.Height))
     End Sub
     Private Sub btnStartUpload_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnStartUpload.Click
-        uploadManager.GridContextStartClick(sender, e)
+        Main.uploadManager.GridContextStartClick(sender, e)
     End Sub
     Private Sub btnPauseUpload_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnPauseUpload.Click
-        uploadManager.GridContextPauseClick(sender, e)
+        Main.uploadManager.GridContextPauseClick(sender, e)
     End Sub
     Private Sub btnKillUpload_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnKillUpload.Click
-        uploadManager.GridContextCancelClick(sender, e)
+        Main.uploadManager.GridContextCancelClick(sender, e)
+    End Sub
+    Private Sub btnRemoveUpload_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        ShowRemoveMenu(btnRemoveUpload, Main.uploadManager)
+    End Sub
+    ''' <summary>
+    ''' The remove buttons drop down the manager's two remove choices, as the sort buttons drop down
+    ''' the orders.
+    ''' </summary>
+    Private Sub ShowRemoveMenu(ByVal button As Control, ByVal manager As TransferManager)
+        If manager Is Nothing Then Exit Sub
+        Dim mnu As New ContextMenu
+        mnu.MenuItems.Add(New MenuItem(My.Resources.TransferContextRemoveAll, AddressOf manager.GridContextRemoveAllClick))
+        mnu.MenuItems.Add(New MenuItem(My.Resources.TransferContextRemoveComplete, AddressOf manager.GridContextRemoveCompleteClick))
+        mnu.Show(button, New Point(15, button.Height))
     End Sub
     Private Sub UploadSortStatus(ByVal sender As Object, ByVal e As System.EventArgs)
         lstUpload.Order = TransferList.TransferListOrder.Progress
@@ -574,8 +588,8 @@ Public Class MainForm
         lstUpload.Order = TransferList.TransferListOrder.Recent
     End Sub
     Private Sub lstUpload_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstUpload.DoubleClick
-        If Not uploadManager Is Nothing Then
-            uploadManager.GridContextDoubleClick(sender, e)
+        If Not Main.uploadManager Is Nothing Then
+            Main.uploadManager.GridContextDoubleClick(sender, e)
         End If
     End Sub
 
@@ -702,14 +716,14 @@ Public Class MainForm
         ' While a login may still be under way (no user yet with auto-login on, or
         ' authenticating), the request is deferred and the queue kept. RefreshControls replays it
         ' once authentication ends, but only while the Account tab is selected.
-        If (user Is Nothing AndAlso My.Settings.UserAutoLogin) OrElse (Not user Is Nothing AndAlso user.Authenticating) Then
+        If (Main.user Is Nothing AndAlso My.Settings.UserAutoLogin) OrElse (Not Main.user Is Nothing AndAlso Main.user.Authenticating) Then
             doDownloadAfterLogin = True
             Exit Sub
         End If
 
 
         ' With no user and auto-login off, this check is skipped and the dialog opens.
-        If Not user Is Nothing AndAlso Not user.Premium Then
+        If Not Main.user Is Nothing AndAlso Not Main.user.Premium Then
             ' Only allow a warning every 10 seconds
             If lastDownloadWarning = Nothing Or DateTime.Now.Subtract(lastDownloadWarning).TotalSeconds > 10 Then
                 lastDownloadWarning = DateTime.Now
@@ -788,20 +802,20 @@ Public Class MainForm
 
     Private Sub lstDownload_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstDownload.DoubleClick
 
-        If Not downloadManager Is Nothing Then
-            downloadManager.GridContextDoubleClick(sender, e)
+        If Not Main.downloadManager Is Nothing Then
+            Main.downloadManager.GridContextDoubleClick(sender, e)
         End If
 
     End Sub
     Private Sub lstDownload_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles lstDownload.KeyDown
-        If e.KeyCode = Keys.Delete AndAlso Not downloadManager Is Nothing Then
-            downloadManager.GridContextRemoveAllClick(sender, e)
+        If e.KeyCode = Keys.Delete AndAlso Not Main.downloadManager Is Nothing Then
+            Main.downloadManager.GridContextRemoveAllClick(sender, e)
         End If
     End Sub
     Private Sub lstDownload_Context(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lstDownload.Context
 
         Try
-            downloadManager.GetGridContext.Show(CType(sender, Control), New Point(e.X, e.Y))
+            Main.downloadManager.GetGridContext.Show(CType(sender, Control), New Point(e.X, e.Y))
         Catch ex As Exception
         End Try
 
@@ -823,7 +837,7 @@ Public Class MainForm
             Dim url As String = CType(e.Data.GetData(DataFormats.Text), String)
             ' Text that is not a well-formed absolute URI is dropped without a message.
             If System.Uri.IsWellFormedUriString(url, UriKind.Absolute) Then
-                downloadManager.CreateDownload(New Uri(url), Nothing, Nothing, Nothing, True)
+                Main.downloadManager.CreateDownload(New Uri(url), Nothing, Nothing, Nothing, True)
             End If
 
         Catch ex As Exception
@@ -848,13 +862,16 @@ Public Class MainForm
 
     End Sub
     Private Sub btnStartDownload_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnStartDownload.Click
-        downloadManager.GridContextStartClick(sender, e)
+        Main.downloadManager.GridContextStartClick(sender, e)
     End Sub
     Private Sub btnPauseDownload_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnPauseDownload.Click
-        downloadManager.GridContextPauseClick(sender, e)
+        Main.downloadManager.GridContextPauseClick(sender, e)
     End Sub
     Private Sub btnKillDownload_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnKillDownload.Click
-        downloadManager.GridContextCancelClick(sender, e)
+        Main.downloadManager.GridContextCancelClick(sender, e)
+    End Sub
+    Private Sub btnRemoveDownload_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        ShowRemoveMenu(btnRemoveDownload, Main.downloadManager)
     End Sub
     Private Sub DownloadSortStatus(ByVal sender As Object, ByVal e As System.EventArgs)
         lstDownload.Order = TransferList.TransferListOrder.Progress
@@ -893,7 +910,7 @@ Public Class MainForm
     End Sub
 
     Private Sub btnLogout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnLogout.Click
-        user.Logout()
+        Main.user.Logout()
     End Sub
     Private Sub btnLogin_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnLogin.Click
         Try
@@ -902,12 +919,12 @@ Public Class MainForm
             ' object.
             My.Settings.UserAutoLogin = chkLogin.Checked
 
-            If user Is Nothing Then Exit Sub
+            If Main.user Is Nothing Then Exit Sub
 
             btnLogin.Enabled = False
             btnLogin.Text = My.Resources.LoginLoggingIn
 
-            user.Authenticate(cmbUsername.Text, txtPassword.Text)
+            Main.user.Authenticate(cmbUsername.Text, txtPassword.Text)
 
             ' If the user wishes to remember the password
             If chkRemember.Checked Then

@@ -126,7 +126,7 @@ Imports System.Net.Sockets
         End Set
     End Property
 
-    Public Property Bytes() As Long
+    Public Property Bytes() As Long Implements ITransferSegment.Bytes
         Get
             Return mBytes
         End Get

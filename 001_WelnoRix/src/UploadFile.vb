@@ -23,6 +23,26 @@ Imports System.Text.RegularExpressions
 
     Protected mRecipients As ArrayList
 
+    ''' <summary>
+    ''' A new upload of fileName, shown as name (the file's own name when none is given). A file
+    ''' that does not exist throws, so CreateUpload can offer to retry.
+    ''' </summary>
+    Public Sub New(ByRef transferManager As TransferManager, ByVal fileName As String, ByVal name As String, _
+                   ByVal description As String, ByVal recipients As ArrayList, ByVal folderID As Long)
+        MyBase.New(transferManager)
+        mFileInfo = New FileInfo(fileName)
+        If Not mFileInfo.Exists Then
+            Throw New FileNotFoundException(String.Format(My.Resources.TransferFileErrorNotExist, fileName), fileName)
+        End If
+        mFileName = mFileInfo.FullName
+        If name Is Nothing OrElse name.Trim() = "" Then name = mFileInfo.Name
+        mName = name
+        mFileLength = mFileInfo.Length
+        mDescription = description
+        mRecipients = recipients
+        mFolderID = folderID
+    End Sub
+
     Private Function GetConnection() As SocketConnection
 
         Try

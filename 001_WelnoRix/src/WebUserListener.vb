@@ -4,7 +4,7 @@ Imports System.Windows.Forms
 ''' <summary>
 ''' ComVisible exposes the public methods to COM callers, such as script in a hosted web page.
 ''' </summary>
-<System.Runtime.InteropServices.ComVisible(True), Security.Permissions.PermissionSet(Security.Permissions.SecurityAction.Demand, Name:="FullTrust")> _
+<System.Runtime.InteropServices.ComVisible(True), System.Security.Permissions.PermissionSet(System.Security.Permissions.SecurityAction.Demand, Name:="FullTrust")> _
 Public Class WebUserListener
 
     Public Sub StartDownload(ByVal urlSource As String, ByVal cookieSource As String)
