@@ -24,9 +24,18 @@ Module Shell
         Open(path)
     End Sub
 
+    ''' <summary>
+    ''' Windows opens the target through the shell; elsewhere the desktop's xdg-open does.
+    ''' </summary>
     Private Sub Open(ByVal target As String)
-        Dim info As New ProcessStartInfo(target)
-        info.UseShellExecute = True
+        Dim info As ProcessStartInfo
+        If Environment.OSVersion.Platform = PlatformID.Unix Then
+            info = New ProcessStartInfo("xdg-open", """" & target & """")
+            info.UseShellExecute = False
+        Else
+            info = New ProcessStartInfo(target)
+            info.UseShellExecute = True
+        End If
         Process.Start(info)
     End Sub
 
