@@ -1,0 +1,80 @@
+Imports System.IO
+
+''' <summary>
+''' The stand-in servers for the tests that talk to them: sign-in and upload on free ports (the
+''' settings are pointed there), the web server on 17080, where the program's resource URLs point.
+''' The accounts file holds demo:secret. Started once for the collection and stopped after it.
+''' </summary>
+Public Class StandIns
+    Implements IDisposable
+
+    Public Shared Folder As String
+    Public Shared SignIn As Stubs.SignInServer
+    Public Shared Upload As Stubs.UploadServer
+    Public Shared Web As Stubs.WebServer
+
+    Public Sub New()
+        Folder = Path.Combine(Path.GetTempPath(), "welnorix-tests-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(Folder)
+        File.WriteAllText(Path.Combine(Folder, "accounts.txt"), "demo:secret" & vbLf)
+        SetVersion("1.0.0", "1")
+
+        SignIn = New Stubs.SignInServer(Path.Combine(Folder, "accounts.txt"))
+        SignIn.Start(0)
+        Upload = New Stubs.UploadServer(Folder)
+        Upload.Start(0)
+        Web = New Stubs.WebServer(Folder, Path.Combine(Folder, "version.txt"), SignIn)
+        Web.Start(17080)
+
+        WelnoRix.My.MySettings.Default("UserServerPort") = SignIn.Port
+        WelnoRix.My.MySettings.Default("UploadServerPort") = Upload.Port
+    End Sub
+
+    ''' <summary>
+    ''' What the version check answers from now on.
+    ''' </summary>
+    Public Shared Sub SetVersion(ByVal version As String, ByVal run As String)
+        File.WriteAllText(Path.Combine(Folder, "version.txt"), "message=&run=" & run & "&version=" & version & "&url=http://127.0.0.1:17080/download")
+    End Sub
+
+    ''' <summary>
+    ''' Polls until the condition holds, letting the window handle its messages; False after the
+    ''' time runs out.
+    ''' </summary>
+    Public Shared Function WaitFor(ByVal condition As Func(Of Boolean), Optional ByVal seconds As Integer = 30) As Boolean
+        Dim until As Date = Date.Now.AddSeconds(seconds)
+        While Date.Now < until
+            If condition() Then Return True
+            Application.DoEvents()
+            Threading.Thread.Sleep(50)
+        End While
+        Return condition()
+    End Function
+
+    ''' <summary>
+    ''' Shows the main window as the program starts it, logged in as demo when login is True.
+    ''' </summary>
+    Public Shared Function ShowMainForm(Optional ByVal login As Boolean = False) As WelnoRix.MainForm
+        Dim form As WelnoRix.MainForm = WelnoRix.My.MyProject.Forms.MainForm
+        form.Show()
+        If login Then
+            form.cmbUsername.Text = "Demo"
+            form.txtPassword.Text = "secret"
+            form.btnLogin.PerformClick()
+            Assert.True(WaitFor(Function() WelnoRix.Main.user.Authenticated))
+        End If
+        Return form
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Web.Stop()
+        Upload.Stop()
+        SignIn.Stop()
+    End Sub
+
+End Class
+
+<CollectionDefinition("StandIns")>
+Public Class StandInsCollection
+    Implements ICollectionFixture(Of StandIns)
+End Class
