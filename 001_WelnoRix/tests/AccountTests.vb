@@ -10,19 +10,8 @@ Public Class AccountTests
 
     Private Shared ReadOnly Settings As WelnoRix.My.MySettings = WelnoRix.My.MySettings.Default
 
-    ''' <summary>
-    ''' Answers the next dialog that opens (on whatever thread) and returns its message.
-    ''' </summary>
     Private Shared Function AnswerDialog(ByVal answer As DialogResult) As String
-        Dim dialog As WelnoRix.CustomDialog = Nothing
-        Assert.True(StandIns.WaitFor(Function()
-                                         dialog = Application.OpenForms.OfType(Of WelnoRix.CustomDialog)().FirstOrDefault(Function(d) d.Visible)
-                                         Return dialog IsNot Nothing
-                                     End Function, 15))
-        Dim message As String = dialog.Message
-        dialog.Invoke(New MethodInvoker(Sub() dialog.DialogResult = answer))
-        StandIns.WaitFor(Function() Not dialog.Visible, 5)
-        Return message
+        Return StandIns.AnswerDialogLater(answer).Result
     End Function
 
     <Fact>

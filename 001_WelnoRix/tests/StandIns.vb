@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Threading.Tasks
 
 ''' <summary>
 ''' The stand-in servers for the tests that talk to them: sign-in and upload on free ports (the
@@ -58,12 +59,44 @@ Public Class StandIns
         Dim form As WelnoRix.MainForm = WelnoRix.My.MyProject.Forms.MainForm
         form.Show()
         If login Then
-            form.cmbUsername.Text = "Demo"
+            form.cmbUsername.Text = "demo"
             form.txtPassword.Text = "secret"
             form.btnLogin.PerformClick()
             Assert.True(WaitFor(Function() WelnoRix.Main.user.Authenticated))
         End If
         Return form
+    End Function
+
+    ''' <summary>
+    ''' From a worker thread, answers the next dialog that opens and returns its message, so the
+    ''' test thread can sit in the modal dialog meanwhile. Nothing when none opens in 15 s.
+    ''' </summary>
+    Public Shared Function AnswerDialogLater(ByVal answer As DialogResult) As Task(Of String)
+        Return Task.Run(Function()
+                            Dim until As Date = Date.Now.AddSeconds(15)
+                            While Date.Now < until
+                                Dim dialog As WelnoRix.CustomDialog = Application.OpenForms.OfType(Of WelnoRix.CustomDialog)().FirstOrDefault(Function(d) d.Visible)
+                                If dialog IsNot Nothing Then
+                                    Dim message As String = dialog.Message
+                                    dialog.Invoke(New MethodInvoker(Sub() dialog.DialogResult = answer))
+                                    Return message
+                                End If
+                                Threading.Thread.Sleep(50)
+                            End While
+                            Return Nothing
+                        End Function)
+    End Function
+
+    ''' <summary>
+    ''' A file of random bytes in the test folder.
+    ''' </summary>
+    Public Shared Function RandomFile(ByVal name As String, ByVal size As Integer) As String
+        Dim bytes(size - 1) As Byte
+        Dim random As New Random(size)
+        random.NextBytes(bytes)
+        Dim fileName As String = Path.Combine(Folder, name)
+        File.WriteAllBytes(fileName, bytes)
+        Return fileName
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose

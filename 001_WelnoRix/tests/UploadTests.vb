@@ -1,0 +1,94 @@
+Imports System.IO
+
+''' <summary>
+''' Uploads through UploadManager and UploadFile against the upload stand-in.
+''' </summary>
+<Collection("StandIns")>
+Public Class UploadTests
+
+    Private Shared Function MenuTexts(ByVal manager As WelnoRix.TransferManager) As String()
+        manager.GridControl.SelectedItems = manager.GridControl.Items
+        Return manager.GetGridContext().MenuItems.Cast(Of MenuItem)().Select(Function(m) m.Text).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub UploadReachesCompleteWithItsURL()
+        Dim form As WelnoRix.MainForm = StandIns.ShowMainForm(True)
+        Try
+            Dim fileName As String = StandIns.RandomFile("holiday photos.bin", 700000)
+            Dim recipients As New ArrayList From {"friend@example.com"}
+            Dim upload As WelnoRix.UploadFile = WelnoRix.Main.uploadManager.CreateUpload(fileName, "Holiday photos", "From the beach", recipients, 0)
+
+            Assert.True(StandIns.WaitFor(Function() upload.Status = WelnoRix.TransferFile.FileStatus.Complete))
+            Dim content As Byte() = File.ReadAllBytes(fileName)
+            Assert.Equal(content, StandIns.Upload.StoredBytes(upload.FileID))
+            Dim hash As String
+            Using md5 As System.Security.Cryptography.MD5 = System.Security.Cryptography.MD5.Create()
+                hash = BitConverter.ToString(md5.ComputeHash(content)).Replace("-", "").ToLower()
+            End Using
+            Assert.Equal(String.Format(WelnoRix.My.MySettings.Default.UploadFileURL, hash, "Holiday_photos"), upload.URL)
+            Assert.Equal(content, New Net.WebClient().DownloadData(upload.URL))
+            Assert.Equal(String.Format(WelnoRix.My.Resources.UploadUser, "demo"), upload.Message)
+
+            Dim menu As String() = MenuTexts(WelnoRix.Main.uploadManager)
+            Assert.Contains(WelnoRix.My.Resources.TransferContextUploadURLGoto, menu)
+            Assert.Contains(WelnoRix.My.Resources.TransferContextRemoveComplete, menu)
+            Assert.DoesNotContain(WelnoRix.My.Resources.TransferContextPause, menu)
+
+            ' The queue is kept in upload.dat, saved on exit, and read back by the next manager.
+            WelnoRix.Main.uploadManager.SaveFiles(True)
+            Dim reloaded As New WelnoRix.UploadManager()
+            Assert.Contains(reloaded.Files.Cast(Of WelnoRix.UploadFile)(), Function(f) f.FileID = upload.FileID AndAlso f.Status = WelnoRix.TransferFile.FileStatus.Complete)
+
+            WelnoRix.Main.uploadManager.GridContextRemoveCompleteClick(Nothing, EventArgs.Empty)
+            Assert.DoesNotContain(upload, WelnoRix.Main.uploadManager.Files.Cast(Of WelnoRix.UploadFile)())
+        Finally
+            form.CloseImmediately()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PausedUploadResumesFromWhatTheServerHolds()
+        Dim form As WelnoRix.MainForm = StandIns.ShowMainForm(True)
+        Dim manager As WelnoRix.UploadManager = WelnoRix.Main.uploadManager
+        Try
+            manager.TransferLimit = 100 * 1024
+            Dim fileName As String = StandIns.RandomFile("big.bin", 3000000)
+            Dim upload As WelnoRix.UploadFile = manager.CreateUpload(fileName, Nothing, Nothing, Nothing, 0)
+            Assert.True(StandIns.WaitFor(Function() upload.Status = WelnoRix.TransferFile.FileStatus.Transferring AndAlso upload.BytesTransferred > 0))
+
+            manager.GridControl.SelectedItems = manager.GridControl.Items
+            manager.GridContextPauseClick(Nothing, EventArgs.Empty)
+            Assert.Equal(WelnoRix.TransferFile.FileStatus.Stopped, upload.Status)
+            Dim menu As String() = MenuTexts(manager)
+            Assert.Contains(WelnoRix.My.Resources.TransferContextStart, menu)
+            Assert.Contains(String.Format(WelnoRix.My.Resources.TransferContextPriority, WelnoRix.My.Resources.TransferPriority3), menu)
+            Threading.Thread.Sleep(500)
+
+            manager.TransferLimit = -1
+            manager.GridContextStartClick(Nothing, EventArgs.Empty)
+            Assert.True(StandIns.WaitFor(Function() upload.Status = WelnoRix.TransferFile.FileStatus.Complete, 60))
+            Assert.Equal(File.ReadAllBytes(fileName), StandIns.Upload.StoredBytes(upload.FileID))
+        Finally
+            manager.TransferLimit = -1
+            form.CloseImmediately()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub MissingFileAsksToRetry()
+        Dim form As WelnoRix.MainForm = StandIns.ShowMainForm()
+        Try
+            Dim missing As String = Path.Combine(StandIns.Folder, "missing.bin")
+            Dim count As Integer = WelnoRix.Main.uploadManager.Files.Count
+            Dim answer = StandIns.AnswerDialogLater(DialogResult.Cancel)
+            Dim created As WelnoRix.UploadFile() = WelnoRix.Main.uploadManager.CreateUpload(New String() {missing}, Nothing, Nothing, Nothing, 0)
+            Assert.Equal(String.Format(WelnoRix.My.Resources.UploadFileErrorRetry, missing), answer.Result)
+            Assert.Empty(created)
+            Assert.Equal(count, WelnoRix.Main.uploadManager.Files.Count)
+        Finally
+            form.CloseImmediately()
+        End Try
+    End Sub
+
+End Class
