@@ -69,11 +69,11 @@ Public Class StandIns
 
     ''' <summary>
     ''' From a worker thread, answers the next dialog that opens and returns its message, so the
-    ''' test thread can sit in the modal dialog meanwhile. Nothing when none opens in 15 s.
+    ''' test thread can sit in the modal dialog meanwhile. Nothing when none opens in time.
     ''' </summary>
-    Public Shared Function AnswerDialogLater(ByVal answer As DialogResult) As Task(Of String)
+    Public Shared Function AnswerDialogLater(ByVal answer As DialogResult, Optional ByVal seconds As Integer = 15) As Task(Of String)
         Return Task.Run(Function()
-                            Dim until As Date = Date.Now.AddSeconds(15)
+                            Dim until As Date = Date.Now.AddSeconds(seconds)
                             While Date.Now < until
                                 Dim dialog As WelnoRix.CustomDialog = Application.OpenForms.OfType(Of WelnoRix.CustomDialog)().FirstOrDefault(Function(d) d.Visible)
                                 If dialog IsNot Nothing Then

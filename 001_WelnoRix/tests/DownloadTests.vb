@@ -1,0 +1,113 @@
+Imports System.IO
+
+''' <summary>
+''' Downloads through DownloadManager and DownloadFile from the web stand-in, behind the premium
+''' gate; premium is set by the test's own call on the sign-in stand-in.
+''' </summary>
+<Collection("StandIns")>
+Public Class DownloadTests
+
+    Private Shared Function NewFolder() As String
+        Dim folder As String = Path.Combine(StandIns.Folder, Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        Return folder
+    End Function
+
+    <Fact>
+    Public Sub NonPremiumAccountsDownloadNothing()
+        StandIns.SignIn.SetPremium("demo", False)
+        Dim form As WelnoRix.MainForm = StandIns.ShowMainForm(True)
+        Try
+            Dim answer = StandIns.AnswerDialogLater(DialogResult.OK)
+            form.AddDownload(New Uri("http://127.0.0.1:17080/source/gate.bin"))
+            form.DoDownloads()
+            Assert.Equal(WelnoRix.My.Resources.DownloadPremiumOnly, answer.Result)
+            ' At most one warning every 10 seconds
+            answer = StandIns.AnswerDialogLater(DialogResult.OK, 2)
+            form.DoDownloads()
+            Assert.Null(answer.Result)
+
+            form.btnTabDownloads.PerformClick()
+            Assert.True(form.pnlDownloadWarning.Visible)
+            Assert.False(form.btnAddDownload.Enabled)
+
+            ' Even a download put straight into the manager does not move.
+            StandIns.RandomFile(Path.Combine("source", "gate.bin"), 1000)
+            Dim folder As String = NewFolder()
+            Dim download As WelnoRix.DownloadFile = WelnoRix.Main.downloadManager.CreateDownload(New Uri("http://127.0.0.1:17080/source/gate.bin"), Nothing, folder)
+            Threading.Thread.Sleep(2000)
+            Assert.Equal(WelnoRix.TransferFile.FileStatus.Queued, download.Status)
+            Assert.Empty(Directory.GetFiles(folder))
+        Finally
+            form.CloseImmediately()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PremiumDownloadFillsThePartFileAndRenamesIt()
+        StandIns.SignIn.SetPremium("demo", True)
+        Dim form As WelnoRix.MainForm = StandIns.ShowMainForm(True)
+        Try
+            Assert.True(WelnoRix.Main.user.Premium)
+            Dim source As String = StandIns.RandomFile(Path.Combine("source", "archive.zip"), 1500000)
+            Dim folder As String = NewFolder()
+            File.WriteAllText(Path.Combine(folder, "archive.zip"), "already here")
+
+            WelnoRix.My.MySettings.Default.DownloadFolder = folder
+            form.AddDownload(New Uri("http://127.0.0.1:17080/source/archive.zip"))
+            Dim accept As Threading.Tasks.Task = Threading.Tasks.Task.Run(
+                Sub()
+                    Dim dialog As WelnoRix.DownloadDialog = Nothing
+                    For i As Integer = 0 To 300
+                        dialog = Application.OpenForms.OfType(Of WelnoRix.DownloadDialog)().FirstOrDefault(Function(d) d.Visible)
+                        If dialog IsNot Nothing Then Exit For
+                        Threading.Thread.Sleep(50)
+                    Next
+                    dialog.Invoke(New MethodInvoker(Sub() CType(dialog.AcceptButton, Button).PerformClick()))
+                End Sub)
+            form.DoDownloads()
+            accept.Wait()
+
+            Dim download As WelnoRix.DownloadFile = WelnoRix.Main.downloadManager.Files.Cast(Of WelnoRix.DownloadFile)().Last()
+            Assert.True(StandIns.WaitFor(Function() download.Status = WelnoRix.TransferFile.FileStatus.Transferring))
+            Assert.True(download.CanResume)
+            Assert.True(StandIns.WaitFor(Function() download.Status = WelnoRix.TransferFile.FileStatus.Complete, 60))
+            ' The name taken gets a free one, and no .part is left.
+            Assert.Equal(Path.Combine(folder, "archive(1).zip"), download.SavedName)
+            Assert.Equal(File.ReadAllBytes(source), File.ReadAllBytes(download.SavedName))
+            Assert.Empty(Directory.GetFiles(folder, "*.part"))
+        Finally
+            WelnoRix.My.MySettings.Default.DownloadFolder = ""
+            StandIns.SignIn.SetPremium("demo", False)
+            form.CloseImmediately()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ProcessedHostsGoThroughTheProcessingAddress()
+        StandIns.SignIn.SetPremium("demo", True)
+        Dim form As WelnoRix.MainForm = StandIns.ShowMainForm(True)
+        Try
+            Dim source As String = StandIns.RandomFile(Path.Combine("source", "movie.avi"), 400000)
+            Dim folder As String = NewFolder()
+            Dim download As WelnoRix.DownloadFile = WelnoRix.Main.downloadManager.CreateDownload(New Uri("http://files.welnorix.com/get/movie.avi"), Nothing, folder)
+            Assert.StartsWith("http://127.0.0.1:17080/process?user=demo&", download.DownloadURI.AbsoluteUri)
+            Assert.True(StandIns.WaitFor(Function() download.Status = WelnoRix.TransferFile.FileStatus.Complete, 60))
+            Assert.Equal(File.ReadAllBytes(source), File.ReadAllBytes(Path.Combine(folder, "movie.avi")))
+        Finally
+            StandIns.SignIn.SetPremium("demo", False)
+            form.CloseImmediately()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub FreeFileNamesKeepTheExtension()
+        Dim folder As String = NewFolder()
+        Dim download As New WelnoRix.DownloadFile(Nothing)
+        Assert.Equal(Path.Combine(folder, "a_b.zip"), download.GetFreeFilename(Path.Combine(folder, "a.b.zip")))
+        File.WriteAllText(Path.Combine(folder, "a_b.zip"), "")
+        Assert.Equal(Path.Combine(folder, "a_b(1).zip"), download.GetFreeFilename(Path.Combine(folder, "a.b.zip")))
+        Assert.Equal(Path.Combine(folder, "_cfg"), download.GetFreeFilename(Path.Combine(folder, ".cfg")))
+    End Sub
+
+End Class
