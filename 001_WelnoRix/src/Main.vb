@@ -88,7 +88,7 @@ Module Main
         ErrorBox.Message = My.Resources.UnexpectedError
         ErrorBox.Focus()
         ErrorBox.TopMost = True
-        ErrorBox.Show()
+        ErrorBox.ShowDialog()
 
         If ErrorBox.DialogResult = DialogResult.Yes Then
             ReportUnexpectedError(e)

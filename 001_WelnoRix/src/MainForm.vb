@@ -105,6 +105,8 @@ Public Class MainForm
     End Sub
     Public Sub CloseImmediately()
         Me.skipExitPrompt = True
+        ' Mono ignores Close on a disabled form, as the form is while the version check runs.
+        Me.Enabled = True
         Me.Close()
     End Sub
 

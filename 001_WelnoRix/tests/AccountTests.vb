@@ -76,6 +76,7 @@ Public Class AccountTests
         Dim form As WelnoRix.MainForm = StandIns.ShowMainForm()
         Dim port As Integer = Settings.UserServerPort
         Try
+            StandIns.WaitFor(Function() Not WelnoRix.Main.user.Authenticating)
             WelnoRix.Main.user.Authenticate("demo", "wrong")
             Assert.Equal(WelnoRix.My.Resources.LoginErrorDetails, AnswerDialog(DialogResult.Retry))
             ' Retry asks the server again, with the same answer

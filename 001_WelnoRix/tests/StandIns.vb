@@ -4,7 +4,8 @@ Imports System.Threading.Tasks
 ''' <summary>
 ''' The stand-in servers for the tests that talk to them: sign-in and upload on free ports (the
 ''' settings are pointed there), the web server on 17080, where the program's resource URLs point.
-''' The accounts file holds demo:secret. Started once for the collection and stopped after it.
+''' The accounts file holds demo:secret. Started once for the collection and stopped after it. The
+''' program's queues and settings are kept in the test folder, not the user's.
 ''' </summary>
 Public Class StandIns
     Implements IDisposable
@@ -17,6 +18,8 @@ Public Class StandIns
     Public Sub New()
         Folder = Path.Combine(Path.GetTempPath(), "welnorix-tests-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(Folder)
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Path.Combine(Folder, "config"))
+        Environment.SetEnvironmentVariable("XDG_DATA_HOME", Path.Combine(Folder, "data"))
         File.WriteAllText(Path.Combine(Folder, "accounts.txt"), "demo:secret" & vbLf)
         SetVersion("1.0.0", "1")
 
