@@ -169,8 +169,9 @@ namespace LannoRo
             // Next open up InprocServer32
             RegistryKey inprocServer32 = regKey.OpenSubKey("InprocServer32", true);
 
-            // And delete the CodeBase key, again not throwing if missing
-            regKey.DeleteSubKey("CodeBase", false);
+            // And delete the CodeBase value, again not throwing if missing
+            inprocServer32.DeleteValue("CodeBase", false);
+            inprocServer32.Close();
 
             // Finally close the main key
             regKey.Close();
