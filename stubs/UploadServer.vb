@@ -1,7 +1,8 @@
 ' Stand-in for the upload server that WelnoRix.UploadFile and UploadSegment talk to. It keeps each
 ' upload's bytes at their offsets, answers "File Status" with the ranges it holds, and once every
 ' byte is there reports Complete with the MD5 of the content and copies the finished file to
-' <folder>/files/<hash>/<name>, where the web stand-in serves the upload's URL.
+' <folder>/files/<hash>/<name>, where the web stand-in serves the upload's URL. What it holds is
+' kept in <folder>/uploads, so an upload can go on after a restart.
 
 ''' <summary>
 ''' Answers "File Start", "File Status" and "Thread Start".
@@ -53,6 +54,7 @@ Public Class UploadServer
                 SyncLock mUploads
                     mUploads(id) = upload
                 End SyncLock
+                Save(upload)
                 AddLine(answer, "Response", "File Start")
                 AddLine(answer, "Success", "1")
                 AddLine(answer, "Server-Addr", "127.0.0.1:" & Port)
@@ -100,12 +102,32 @@ Public Class UploadServer
     End Sub
 
     Private Function Find(ByVal request As Hashtable) As Upload
+        Dim id As String = CStr(request("file-id"))
         SyncLock mUploads
-            Dim upload As Upload = CType(mUploads(CStr(request("file-id"))), Upload)
+            Dim upload As Upload = CType(mUploads(id), Upload)
+            Dim saved As String = Path.Combine(mFolder, "uploads", id & ".txt")
+            If upload Is Nothing AndAlso id IsNot Nothing AndAlso File.Exists(saved) Then
+                ' Name, size, passkey, then one received range "start-end" a line.
+                Dim lines As String() = File.ReadAllLines(saved)
+                upload = New Upload With {.Name = lines(0), .Size = CLng(lines(1)), .PassKey = lines(2), .DataFile = Path.Combine(mFolder, "uploads", id)}
+                For i As Integer = 3 To lines.Length - 1
+                    Dim bounds As String() = lines(i).Split("-"c)
+                    upload.Ranges.Add(New Long() {CLng(bounds(0)), CLng(bounds(1))})
+                Next
+                mUploads(id) = upload
+            End If
             If upload Is Nothing OrElse upload.PassKey <> CStr(request("passkey")) Then Return Nothing
             Return upload
         End SyncLock
     End Function
+
+    Private Sub Save(ByVal upload As Upload)
+        Dim lines As New List(Of String) From {upload.Name, upload.Size.ToString(), upload.PassKey}
+        For Each range As Long() In upload.Ranges
+            lines.Add(range(0) & "-" & range(1))
+        Next
+        File.WriteAllLines(upload.DataFile & ".txt", lines)
+    End Sub
 
     ''' <summary>
     ''' Writes the bytes at their offset and merges their range with the ones held.
@@ -128,6 +150,7 @@ Public Class UploadServer
                 End If
             Next
             upload.Ranges = merged
+            Save(upload)
         End SyncLock
     End Sub
 

@@ -59,6 +59,14 @@ Imports System.Text.RegularExpressions
         Return mSocketConnection
     End Function
 
+    ''' <summary>
+    ''' A FileInfo read back from the saved queue is refreshed, so Exists looks at the disk again.
+    ''' </summary>
+    Public Overrides Sub Loaded()
+        MyBase.Loaded()
+        mFileInfo.Refresh()
+    End Sub
+
     Public Overrides Sub DrawGrid()
         MyBase.DrawGrid()
         If mControl IsNot Nothing Then

@@ -6,8 +6,13 @@ Imports System.IO
 <Collection("StandIns")>
 Public Class UploadTests
 
-    Private Shared Function MenuTexts(ByVal manager As WelnoRix.TransferManager) As String()
-        manager.GridControl.SelectedItems = manager.GridControl.Items
+    ''' <summary>
+    ''' The context menu offered for this file alone.
+    ''' </summary>
+    Private Shared Function MenuTexts(ByVal manager As WelnoRix.TransferManager, ByVal file As WelnoRix.TransferFile) As String()
+        Dim selected As New WelnoRix.TransferListItemCollection
+        selected.Add(file.Control)
+        manager.GridControl.SelectedItems = selected
         Return manager.GetGridContext().MenuItems.Cast(Of MenuItem)().Select(Function(m) m.Text).ToArray()
     End Function
 
@@ -30,7 +35,7 @@ Public Class UploadTests
             Assert.Equal(content, New Net.WebClient().DownloadData(upload.URL))
             Assert.Equal(String.Format(WelnoRix.My.Resources.UploadUser, "demo"), upload.Message)
 
-            Dim menu As String() = MenuTexts(WelnoRix.Main.uploadManager)
+            Dim menu As String() = MenuTexts(WelnoRix.Main.uploadManager, upload)
             Assert.Contains(WelnoRix.My.Resources.TransferContextUploadURLGoto, menu)
             Assert.Contains(WelnoRix.My.Resources.TransferContextRemoveComplete, menu)
             Assert.DoesNotContain(WelnoRix.My.Resources.TransferContextPause, menu)
@@ -40,6 +45,7 @@ Public Class UploadTests
             Dim reloaded As New WelnoRix.UploadManager()
             Assert.Contains(reloaded.Files.Cast(Of WelnoRix.UploadFile)(), Function(f) f.FileID = upload.FileID AndAlso f.Status = WelnoRix.TransferFile.FileStatus.Complete)
 
+            MenuTexts(WelnoRix.Main.uploadManager, upload)
             WelnoRix.Main.uploadManager.GridContextRemoveCompleteClick(Nothing, EventArgs.Empty)
             Assert.DoesNotContain(upload, WelnoRix.Main.uploadManager.Files.Cast(Of WelnoRix.UploadFile)())
         Finally
@@ -57,10 +63,11 @@ Public Class UploadTests
             Dim upload As WelnoRix.UploadFile = manager.CreateUpload(fileName, Nothing, Nothing, Nothing, 0)
             Assert.True(StandIns.WaitFor(Function() upload.Status = WelnoRix.TransferFile.FileStatus.Transferring AndAlso upload.BytesTransferred > 0))
 
-            manager.GridControl.SelectedItems = manager.GridControl.Items
+            Dim menu As String() = MenuTexts(manager, upload)
+            Assert.Contains(WelnoRix.My.Resources.TransferContextPause, menu)
             manager.GridContextPauseClick(Nothing, EventArgs.Empty)
             Assert.Equal(WelnoRix.TransferFile.FileStatus.Stopped, upload.Status)
-            Dim menu As String() = MenuTexts(manager)
+            menu = MenuTexts(manager, upload)
             Assert.Contains(WelnoRix.My.Resources.TransferContextStart, menu)
             Assert.Contains(String.Format(WelnoRix.My.Resources.TransferContextPriority, WelnoRix.My.Resources.TransferPriority3), menu)
             Threading.Thread.Sleep(500)
@@ -71,6 +78,30 @@ Public Class UploadTests
             Assert.Equal(File.ReadAllBytes(fileName), StandIns.Upload.StoredBytes(upload.FileID))
         Finally
             manager.TransferLimit = -1
+            form.CloseImmediately()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub UnfinishedUploadFinishesAfterRestart()
+        Dim form As WelnoRix.MainForm = StandIns.ShowMainForm(True)
+        Dim fileName As String = StandIns.RandomFile("restart.bin", 2000000)
+        Dim fileID As String
+        Try
+            WelnoRix.Main.uploadManager.TransferLimit = 100 * 1024
+            Dim upload As WelnoRix.UploadFile = WelnoRix.Main.uploadManager.CreateUpload(fileName, Nothing, Nothing, Nothing, 0)
+            Assert.True(StandIns.WaitFor(Function() upload.Status = WelnoRix.TransferFile.FileStatus.Transferring AndAlso upload.BytesTransferred > 0))
+            fileID = upload.FileID
+        Finally
+            form.CloseImmediately()
+        End Try
+
+        form = StandIns.ShowMainForm(True)
+        Try
+            Dim upload As WelnoRix.UploadFile = WelnoRix.Main.uploadManager.Files.Cast(Of WelnoRix.UploadFile)().Single(Function(f) f.FileID = fileID)
+            Assert.True(StandIns.WaitFor(Function() upload.Status = WelnoRix.TransferFile.FileStatus.Complete, 60))
+            Assert.Equal(File.ReadAllBytes(fileName), StandIns.Upload.StoredBytes(fileID))
+        Finally
             form.CloseImmediately()
         End Try
     End Sub
