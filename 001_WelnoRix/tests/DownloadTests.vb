@@ -55,18 +55,9 @@ Public Class DownloadTests
 
             WelnoRix.My.MySettings.Default.DownloadFolder = folder
             form.AddDownload(New Uri("http://127.0.0.1:17080/source/archive.zip"))
-            Dim accept As Threading.Tasks.Task = Threading.Tasks.Task.Run(
-                Sub()
-                    Dim dialog As WelnoRix.DownloadDialog = Nothing
-                    For i As Integer = 0 To 300
-                        dialog = Application.OpenForms.OfType(Of WelnoRix.DownloadDialog)().FirstOrDefault(Function(d) d.Visible)
-                        If dialog IsNot Nothing Then Exit For
-                        Threading.Thread.Sleep(50)
-                    Next
-                    dialog.Invoke(New MethodInvoker(Sub() CType(dialog.AcceptButton, Button).PerformClick()))
-                End Sub)
+            Dim accept = StandIns.AcceptDialogLater(Of WelnoRix.DownloadDialog)()
             form.DoDownloads()
-            accept.Wait()
+            Assert.NotNull(accept.Result)
 
             Dim download As WelnoRix.DownloadFile = WelnoRix.Main.downloadManager.Files.Cast(Of WelnoRix.DownloadFile)().Last()
             Assert.True(StandIns.WaitFor(Function() download.Status = WelnoRix.TransferFile.FileStatus.Transferring))

@@ -62,16 +62,12 @@ Public Class ProgramTests
         Dim form As WelnoRix.MainForm = StandIns.ShowMainForm()
         Try
             Settings.MinimizeAskAgain = True
-            Dim answer = Threading.Tasks.Task.Run(Sub()
-                                                      Dim dialog As WelnoRix.MinimizeDialog = Nothing
-                                                      StandIns.WaitFor(Function()
-                                                                           dialog = Application.OpenForms.OfType(Of WelnoRix.MinimizeDialog)().FirstOrDefault(Function(d) d.Visible)
-                                                                           Return dialog IsNot Nothing
-                                                                       End Function, 15)
-                                                      dialog.Invoke(New MethodInvoker(Sub() dialog.DialogResult = DialogResult.Yes))
-                                                  End Sub)
+            Dim answer = StandIns.OnDialog(Of WelnoRix.MinimizeDialog)(Function(dialog)
+                                                                             dialog.DialogResult = DialogResult.Yes
+                                                                             Return dialog.Text
+                                                                         End Function)
             form.Close()
-            answer.Wait()
+            Assert.NotNull(answer.Result)
             Assert.False(form.IsDisposed)
             Assert.False(form.Visible)
             Assert.True(Settings.MinimizeToTray)
@@ -95,20 +91,13 @@ Public Class ProgramTests
         Dim form As WelnoRix.MainForm = StandIns.ShowMainForm(True)
         Try
             Dim fileName As String = StandIns.RandomFile("handed over.bin", 5000)
-            Dim accept = Threading.Tasks.Task.Run(Sub()
-                                                      Dim dialog As WelnoRix.UploadDialog = Nothing
-                                                      StandIns.WaitFor(Function()
-                                                                           dialog = Application.OpenForms.OfType(Of WelnoRix.UploadDialog)().FirstOrDefault(Function(d) d.Visible)
-                                                                           Return dialog IsNot Nothing
-                                                                       End Function, 15)
-                                                      dialog.Invoke(New MethodInvoker(Sub() CType(dialog.AcceptButton, Button).PerformClick()))
-                                                  End Sub)
+            Dim accept = StandIns.AcceptDialogLater(Of WelnoRix.UploadDialog)()
             Dim count As Integer = WelnoRix.Main.uploadManager.Files.Count
             ' A value starting with "/" reads as a switch, so the file is named relative to the
             ' running program's folder.
             Environment.CurrentDirectory = StandIns.Folder
             form.StartupNextInstance(Nothing, New Microsoft.VisualBasic.ApplicationServices.StartupNextInstanceEventArgs(New ReadOnlyCollection(Of String)({"-u", "handed over.bin"}), True))
-            accept.Wait()
+            Assert.NotNull(accept.Result)
             Dim upload As WelnoRix.UploadFile = WelnoRix.Main.uploadManager.Files.Cast(Of WelnoRix.UploadFile)().Last()
             Assert.Equal(count + 1, WelnoRix.Main.uploadManager.Files.Count)
             Assert.Equal(fileName, upload.FileInfo.FullName)

@@ -71,23 +71,40 @@ Public Class StandIns
     End Function
 
     ''' <summary>
-    ''' From a worker thread, answers the next dialog that opens and returns its message, so the
-    ''' test thread can sit in the modal dialog meanwhile. Nothing when none opens in time.
+    ''' From a worker thread, finds the next dialog of type T that opens and acts on it on the
+    ''' dialog's own thread, so the test thread can sit in the modal dialog meanwhile. Nothing when
+    ''' none opens in time, else what act returns.
     ''' </summary>
-    Public Shared Function AnswerDialogLater(ByVal answer As DialogResult, Optional ByVal seconds As Integer = 15) As Task(Of String)
+    Public Shared Function OnDialog(Of T As Form)(ByVal act As Func(Of T, String), Optional ByVal seconds As Integer = 15) As Task(Of String)
         Return Task.Run(Function()
                             Dim until As Date = Date.Now.AddSeconds(seconds)
                             While Date.Now < until
-                                Dim dialog As WelnoRix.CustomDialog = Application.OpenForms.OfType(Of WelnoRix.CustomDialog)().FirstOrDefault(Function(d) d.Visible)
-                                If dialog IsNot Nothing Then
-                                    Dim message As String = dialog.Message
-                                    dialog.Invoke(New MethodInvoker(Sub() dialog.DialogResult = answer))
-                                    Return message
-                                End If
+                                Dim dialog As T = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(d) d.Visible)
+                                If dialog IsNot Nothing Then Return CStr(dialog.Invoke(act, dialog))
                                 Threading.Thread.Sleep(50)
                             End While
                             Return Nothing
                         End Function)
+    End Function
+
+    ''' <summary>
+    ''' Answers the next message dialog and returns its message.
+    ''' </summary>
+    Public Shared Function AnswerDialogLater(ByVal answer As DialogResult, Optional ByVal seconds As Integer = 15) As Task(Of String)
+        Return OnDialog(Of WelnoRix.CustomDialog)(Function(dialog)
+                                                      dialog.DialogResult = answer
+                                                      Return dialog.Message
+                                                  End Function, seconds)
+    End Function
+
+    ''' <summary>
+    ''' Presses OK (the accept button) on the next dialog of type T.
+    ''' </summary>
+    Public Shared Function AcceptDialogLater(Of T As Form)() As Task(Of String)
+        Return OnDialog(Of T)(Function(dialog)
+                                  CType(dialog.AcceptButton, Button).PerformClick()
+                                  Return dialog.Text
+                              End Function)
     End Function
 
     ''' <summary>

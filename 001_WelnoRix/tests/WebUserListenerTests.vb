@@ -13,17 +13,10 @@ Public Class WebUserListenerTests
         Try
             StandIns.RandomFile(Path.Combine("source", "page.bin"), 2000)
             WelnoRix.My.MySettings.Default.DownloadFolder = StandIns.Folder
-            Dim accept = Threading.Tasks.Task.Run(Sub()
-                                                      Dim dialog As WelnoRix.DownloadDialog = Nothing
-                                                      StandIns.WaitFor(Function()
-                                                                           dialog = Application.OpenForms.OfType(Of WelnoRix.DownloadDialog)().FirstOrDefault(Function(d) d.Visible)
-                                                                           Return dialog IsNot Nothing
-                                                                       End Function, 15)
-                                                      dialog.Invoke(New MethodInvoker(Sub() CType(dialog.AcceptButton, Button).PerformClick()))
-                                                  End Sub)
+            Dim accept = StandIns.AcceptDialogLater(Of WelnoRix.DownloadDialog)()
             Dim url As New Uri("http://127.0.0.1:17080/source/page.bin")
             Call New WelnoRix.WebUserListener().StartDownload(url.AbsoluteUri, "sid=42; lang=en&theme=x=y")
-            accept.Wait()
+            Assert.NotNull(accept.Result)
 
             Dim download As WelnoRix.DownloadFile = WelnoRix.Main.downloadManager.Files.Cast(Of WelnoRix.DownloadFile)().Last()
             Assert.Equal(url, download.SourceURI)
