@@ -81,7 +81,7 @@ Public Class CustomDialog
     ''' <summary>
     ''' Takes pairs of caption and result.
     ''' </summary>
-    Private Sub SetButtons(ByVal ParamArray captionsAndResults() As Object)
+    Protected Sub SetButtons(ByVal ParamArray captionsAndResults() As Object)
         mButtonPanel.Controls.Clear()
         Dim buttons As New ArrayList
         For i As Integer = 0 To captionsAndResults.Length - 1 Step 2
