@@ -75,6 +75,40 @@ Public Class DownloadTests
     End Sub
 
     <Fact>
+    Public Sub PausedDownloadResumesAndARemovedOneLeavesNoPartFile()
+        StandIns.SignIn.SetPremium("demo", True)
+        Dim form As WelnoRix.MainForm = StandIns.ShowMainForm(True)
+        Dim manager As WelnoRix.DownloadManager = WelnoRix.Main.downloadManager
+        Try
+            manager.TransferLimit = 100 * 1024
+            Dim source As String = StandIns.RandomFile(Path.Combine("source", "slow.bin"), 3000000)
+            Dim folder As String = NewFolder()
+            Dim download As WelnoRix.DownloadFile = manager.CreateDownload(New Uri("http://127.0.0.1:17080/source/slow.bin"), Nothing, folder)
+            Assert.True(StandIns.WaitFor(Function() download.Status = WelnoRix.TransferFile.FileStatus.Transferring AndAlso download.BytesTransferred > 0))
+            manager.GridControl.SelectedItems = manager.GridControl.Items
+            manager.GridContextPauseClick(Nothing, EventArgs.Empty)
+            Assert.Equal(WelnoRix.TransferFile.FileStatus.Stopped, download.Status)
+            Assert.Single(Directory.GetFiles(folder, "*.part"))
+
+            manager.TransferLimit = -1
+            manager.GridContextStartClick(Nothing, EventArgs.Empty)
+            Assert.True(StandIns.WaitFor(Function() download.Status = WelnoRix.TransferFile.FileStatus.Complete, 60))
+            Assert.Equal(File.ReadAllBytes(source), File.ReadAllBytes(download.SavedName))
+
+            manager.TransferLimit = 100 * 1024
+            Dim removed As WelnoRix.DownloadFile = manager.CreateDownload(New Uri("http://127.0.0.1:17080/source/slow.bin"), Nothing, folder)
+            Assert.True(StandIns.WaitFor(Function() removed.Status = WelnoRix.TransferFile.FileStatus.Transferring))
+            manager.RemoveFile(removed)
+            Assert.Empty(Directory.GetFiles(folder, "*.part"))
+            Assert.DoesNotContain(removed, manager.Files.Cast(Of WelnoRix.DownloadFile)())
+        Finally
+            manager.TransferLimit = -1
+            StandIns.SignIn.SetPremium("demo", False)
+            form.CloseImmediately()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ProcessedHostsGoThroughTheProcessingAddress()
         StandIns.SignIn.SetPremium("demo", True)
         Dim form As WelnoRix.MainForm = StandIns.ShowMainForm(True)
