@@ -62,13 +62,8 @@ Public Class UploadServer
                 AddLine(answer, "Passkey", upload.PassKey)
 
             Case "File Status"
-                Dim upload As Upload = Find(request)
-                AddLine(answer, "Response", "File Status")
-                If upload Is Nothing Then
-                    AddLine(answer, "Error-No", "1")
-                    AddLine(answer, "Error-Desc", "Unknown file")
-                    Exit Sub
-                End If
+                Dim upload As Upload = Find(request, answer)
+                If upload Is Nothing Then Exit Sub
                 SyncLock upload
                     Dim rows As New List(Of String)
                     For Each range As Long() In upload.Ranges
@@ -84,13 +79,8 @@ Public Class UploadServer
                 End SyncLock
 
             Case "Thread Start"
-                Dim upload As Upload = Find(request)
-                AddLine(answer, "Response", "Thread Start")
-                If upload Is Nothing Then
-                    AddLine(answer, "Error-No", "1")
-                    AddLine(answer, "Error-Desc", "Unknown file")
-                    Exit Sub
-                End If
+                Dim upload As Upload = Find(request, answer)
+                If upload Is Nothing Then Exit Sub
                 Dim offset As Long = CLng(request("offset"))
                 Dim size As Integer = CInt(request("data"))
                 Dim buffer(size - 1) As Byte
@@ -101,8 +91,25 @@ Public Class UploadServer
         End Select
     End Sub
 
-    Private Function Find(ByVal request As Hashtable) As Upload
-        Dim id As String = CStr(request("file-id"))
+    ''' <summary>
+    ''' Starts the answer to the request and returns the upload it names; an unknown id or a wrong
+    ''' passkey is answered with an error and gives Nothing.
+    ''' </summary>
+    Private Function Find(ByVal request As Hashtable, ByVal answer As StringBuilder) As Upload
+        AddLine(answer, "Response", CStr(request("request")))
+        Dim upload As Upload = Load(CStr(request("file-id")))
+        If upload Is Nothing OrElse upload.PassKey <> CStr(request("passkey")) Then
+            AddLine(answer, "Error-No", "1")
+            AddLine(answer, "Error-Desc", "Unknown file")
+            Return Nothing
+        End If
+        Return upload
+    End Function
+
+    ''' <summary>
+    ''' The upload with this id, read back from its folder when the server has restarted.
+    ''' </summary>
+    Private Function Load(ByVal id As String) As Upload
         SyncLock mUploads
             Dim upload As Upload = CType(mUploads(id), Upload)
             Dim saved As String = Path.Combine(mFolder, "uploads", id & ".txt")
@@ -116,7 +123,6 @@ Public Class UploadServer
                 Next
                 mUploads(id) = upload
             End If
-            If upload Is Nothing OrElse upload.PassKey <> CStr(request("passkey")) Then Return Nothing
             Return upload
         End SyncLock
     End Function
