@@ -109,6 +109,27 @@ Public Class DownloadTests
     End Sub
 
     <Fact>
+    Public Sub DownloadKeepsToItsTransferLimit()
+        StandIns.SignIn.SetPremium("demo", True)
+        Dim form As WelnoRix.MainForm = StandIns.ShowMainForm(True)
+        Dim manager As WelnoRix.DownloadManager = WelnoRix.Main.downloadManager
+        Try
+            manager.TransferLimit = 16 * 1024
+            ' As after a Save in Settings: the idle manager takes the base throttle first.
+            Assert.True(StandIns.WaitFor(Function() manager.Throttle = 1))
+            StandIns.RandomFile(Path.Combine("source", "limited.bin"), 6000000)
+            Dim download As WelnoRix.DownloadFile = manager.CreateDownload(New Uri("http://127.0.0.1:17080/source/limited.bin"), Nothing, NewFolder())
+            Assert.True(StandIns.WaitFor(Function() download.Status = WelnoRix.TransferFile.FileStatus.Transferring))
+            Assert.InRange(StandIns.AverageRate(download, 10), manager.TransferLimit / 1.5, manager.TransferLimit * 1.5)
+            manager.RemoveFile(download)
+        Finally
+            manager.TransferLimit = -1
+            StandIns.SignIn.SetPremium("demo", False)
+            form.CloseImmediately()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ProcessedHostsGoThroughTheProcessingAddress()
         StandIns.SignIn.SetPremium("demo", True)
         Dim form As WelnoRix.MainForm = StandIns.ShowMainForm(True)

@@ -56,6 +56,18 @@ Public Class StandIns
     End Function
 
     ''' <summary>
+    ''' The transfer's average rate in bytes a second over seconds, taken after three seconds in
+    ''' which the manager's throttle settles.
+    ''' </summary>
+    Public Shared Function AverageRate(ByVal file As WelnoRix.TransferFile, ByVal seconds As Integer) As Double
+        WaitFor(Function() False, 3)
+        Dim first As Long = file.BytesTransferred
+        Dim started As Date = Date.Now
+        WaitFor(Function() False, seconds)
+        Return (file.BytesTransferred - first) / (Date.Now - started).TotalSeconds
+    End Function
+
+    ''' <summary>
     ''' Shows the main window as the program starts it, logged in as demo when login is True.
     ''' </summary>
     Public Shared Function ShowMainForm(Optional ByVal login As Boolean = False) As WelnoRix.MainForm

@@ -83,6 +83,24 @@ Public Class UploadTests
     End Sub
 
     <Fact>
+    Public Sub UploadKeepsToItsTransferLimit()
+        Dim form As WelnoRix.MainForm = StandIns.ShowMainForm(True)
+        Dim manager As WelnoRix.UploadManager = WelnoRix.Main.uploadManager
+        Try
+            manager.TransferLimit = 16 * 1024
+            ' As after a Save in Settings: the idle manager takes the base throttle first.
+            Assert.True(StandIns.WaitFor(Function() manager.Throttle = 1))
+            Dim upload As WelnoRix.UploadFile = manager.CreateUpload(StandIns.RandomFile("limited.bin", 6000000), Nothing, Nothing, Nothing, 0)
+            Assert.True(StandIns.WaitFor(Function() upload.Status = WelnoRix.TransferFile.FileStatus.Transferring))
+            Assert.InRange(StandIns.AverageRate(upload, 10), manager.TransferLimit / 1.5, manager.TransferLimit * 1.5)
+            manager.RemoveFile(upload)
+        Finally
+            manager.TransferLimit = -1
+            form.CloseImmediately()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub UnfinishedUploadFinishesAfterRestart()
         Dim form As WelnoRix.MainForm = StandIns.ShowMainForm(True)
         Dim fileName As String = StandIns.RandomFile("restart.bin", 2000000)

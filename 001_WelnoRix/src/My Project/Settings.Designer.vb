@@ -330,7 +330,7 @@ Namespace My
         End Property
 
         <Global.System.Configuration.ApplicationScopedSettingAttribute(), _
-         Global.System.Configuration.DefaultSettingValueAttribute("8192")> _
+         Global.System.Configuration.DefaultSettingValueAttribute("1024")> _
         Public ReadOnly Property TransferFileSegmentChunkLength() As Long
             Get
                 Return CType(Me("TransferFileSegmentChunkLength"), Long)
