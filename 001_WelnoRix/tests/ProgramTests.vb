@@ -163,6 +163,29 @@ Public Class ProgramTests
     End Sub
 
     <Fact>
+    Public Sub UnhandledErrorAsksOnceThoughAnotherThreadReadMyApplication()
+        ' The running application, and the one a worker thread makes as the version check does.
+        Dim running As Object = WelnoRix.My.MyProject.Application
+        Dim worker As New Threading.Thread(Sub() running = WelnoRix.My.MyProject.Application.Info)
+        worker.Start()
+        worker.Join()
+        Dim asked As New List(Of WelnoRix.CustomDialog)
+        Dim answering = Threading.Tasks.Task.Run(Sub()
+                                                     Dim until As Date = Date.Now.AddSeconds(3)
+                                                     While Date.Now < until
+                                                         For Each dialog In Application.OpenForms.OfType(Of WelnoRix.CustomDialog)().Where(Function(d) d.Visible AndAlso Not asked.Contains(d)).ToList()
+                                                             asked.Add(dialog)
+                                                             dialog.Invoke(Sub() dialog.DialogResult = DialogResult.No)
+                                                         Next
+                                                         Threading.Thread.Sleep(50)
+                                                     End While
+                                                 End Sub)
+        Application.OnThreadException(New Exception("asked once"))
+        answering.Wait()
+        Assert.Single(asked)
+    End Sub
+
+    <Fact>
     Public Sub WorkerErrorOffersRetry()
         Dim form As WelnoRix.MainForm = StandIns.ShowMainForm()
         Try

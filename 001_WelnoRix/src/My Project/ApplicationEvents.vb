@@ -8,7 +8,10 @@ Namespace My
 
         Private Sub MyApplication_UnhandledException(ByVal sender As Object, ByVal e As Microsoft.VisualBasic.ApplicationServices.UnhandledExceptionEventArgs) Handles Me.UnhandledException
             e.ExitApplication = False
-            Global.WelnoRix.Main.UnexpectedError(e.Exception)
+            ' Mono keeps Application.ThreadException as one event for every thread, so a MyApplication
+            ' that another thread makes through My.Application hears the same error: only the
+            ' running one asks.
+            If Me Is My.Application Then Global.WelnoRix.Main.UnexpectedError(e.Exception)
         End Sub
 
     End Class
