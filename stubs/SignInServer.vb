@@ -1,6 +1,7 @@
 ' Stand-in for the sign-in and billing service that WelnoRix.User talks to. It checks names and
-' passwords against an accounts file (one "name:password" a line) and answers with empty file and
-' folder tables. No account is premium: only a test's own call to SetPremium makes one premium.
+' passwords against an accounts file (one "name:password" a line) and answers with an empty file
+' table and the account's folders from folders.txt beside it (one "name:id:folder name" a line).
+' No account is premium: only a test's own call to SetPremium makes one premium.
 
 ''' <summary>
 ''' Answers "Request: Authenticate" with Success, Files, Folders and Type.
@@ -36,6 +37,20 @@ Public Class SignInServer
         Return False
     End Function
 
+    ''' <summary>
+    ''' The account's folders as table rows "id,name", from folders.txt beside the accounts file.
+    ''' </summary>
+    Public Function Folders(ByVal name As String) As List(Of String)
+        Dim rows As New List(Of String)
+        Dim foldersFile As String = Path.Combine(Path.GetDirectoryName(mAccountsFile), "folders.txt")
+        If Not File.Exists(foldersFile) Then Return rows
+        For Each line As String In File.ReadAllLines(foldersFile)
+            Dim fields As String() = line.Split(New Char() {":"c}, 3)
+            If fields.Length = 3 AndAlso fields(0).Trim().ToLower() = name.Trim().ToLower() Then rows.Add(fields(1).Trim() & "," & Web.HttpUtility.UrlEncode(fields(2).Trim()))
+        Next
+        Return rows
+    End Function
+
     Public Function IsPremium(ByVal name As String) As Boolean
         SyncLock mPremium
             Return name IsNot Nothing AndAlso CBool(If(mPremium(name.ToLower()), False))
@@ -51,7 +66,7 @@ Public Class SignInServer
         AddLine(answer, "Success", If(success, "1", "0"))
         If success Then
             AddTable(answer, "Files", "name,url", New String() {})
-            AddTable(answer, "Folders", "id,name", New String() {})
+            AddTable(answer, "Folders", "id,name", Folders(name))
             AddLine(answer, "Type", If(IsPremium(name), "premium", "standard"))
         End If
     End Sub

@@ -1,5 +1,5 @@
 ' Stand-in for the upload server that WelnoRix.UploadFile and UploadSegment talk to. It keeps each
-' upload's bytes at their offsets, answers "File Status" with the ranges it holds, and once every
+' upload's folder id and its bytes at their offsets, answers "File Status" with the ranges it holds, and once every
 ' byte is there reports Complete with the MD5 of the content and copies the finished file to
 ' <folder>/files/<hash>/<name>, where the web stand-in serves the upload's URL. What it holds is
 ' kept in <folder>/uploads, so an upload can go on after a restart.
@@ -11,11 +11,13 @@ Public Class UploadServer
     Inherits LineServer
 
     ''' <summary>
-    ''' One upload: its name, size, passkey, the file holding the bytes and the ranges received.
+    ''' One upload: its name, size, passkey, folder id, the file holding the bytes and the ranges
+    ''' received.
     ''' </summary>
     Private Class Upload
         Public Name As String
         Public Size As Long
+        Public FolderID As Long
         Public PassKey As String
         Public DataFile As String
         Public Ranges As New List(Of Long())
@@ -40,6 +42,13 @@ Public Class UploadServer
         Return File.ReadAllBytes(CType(mUploads(fileID), Upload).DataFile)
     End Function
 
+    ''' <summary>
+    ''' The folder id that the upload with this id was started with.
+    ''' </summary>
+    Public Function StoredFolderID(ByVal fileID As String) As Long
+        Return CType(mUploads(fileID), Upload).FolderID
+    End Function
+
     Protected Overrides Sub Handle(ByVal reader As LineReader, ByVal answer As StringBuilder)
         Dim request As Hashtable = reader.ReadHeaders("data")
         Select Case CStr(request("request"))
@@ -47,6 +56,7 @@ Public Class UploadServer
                 Dim upload As New Upload
                 upload.Name = CStr(request("filename"))
                 upload.Size = CLng(request("size"))
+                upload.FolderID = CLng(If(request("folder-id"), 0))
                 upload.PassKey = Guid.NewGuid().ToString("N")
                 Dim id As String = Guid.NewGuid().ToString("N")
                 upload.DataFile = Path.Combine(mFolder, "uploads", id)
@@ -114,10 +124,10 @@ Public Class UploadServer
             Dim upload As Upload = CType(mUploads(id), Upload)
             Dim saved As String = Path.Combine(mFolder, "uploads", id & ".txt")
             If upload Is Nothing AndAlso id IsNot Nothing AndAlso File.Exists(saved) Then
-                ' Name, size, passkey, then one received range "start-end" a line.
+                ' Name, size, passkey, folder id, then one received range "start-end" a line.
                 Dim lines As String() = File.ReadAllLines(saved)
-                upload = New Upload With {.Name = lines(0), .Size = CLng(lines(1)), .PassKey = lines(2), .DataFile = Path.Combine(mFolder, "uploads", id)}
-                For i As Integer = 3 To lines.Length - 1
+                upload = New Upload With {.Name = lines(0), .Size = CLng(lines(1)), .PassKey = lines(2), .FolderID = CLng(lines(3)), .DataFile = Path.Combine(mFolder, "uploads", id)}
+                For i As Integer = 4 To lines.Length - 1
                     Dim bounds As String() = lines(i).Split("-"c)
                     upload.Ranges.Add(New Long() {CLng(bounds(0)), CLng(bounds(1))})
                 Next
@@ -128,7 +138,7 @@ Public Class UploadServer
     End Function
 
     Private Sub Save(ByVal upload As Upload)
-        Dim lines As New List(Of String) From {upload.Name, upload.Size.ToString(), upload.PassKey}
+        Dim lines As New List(Of String) From {upload.Name, upload.Size.ToString(), upload.PassKey, upload.FolderID.ToString()}
         For Each range As Long() In upload.Ranges
             lines.Add(range(0) & "-" & range(1))
         Next

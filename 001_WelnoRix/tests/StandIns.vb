@@ -4,7 +4,7 @@ Imports System.Threading.Tasks
 ''' <summary>
 ''' The stand-in servers for the tests that talk to them: sign-in and upload on free ports (the
 ''' settings are pointed there), the web server on 17080, where the program's resource URLs point.
-''' The accounts file holds demo:secret. Started once for the collection and stopped after it. The
+''' The accounts file holds demo:secret, with two folders, and tester:letmein, with none. Started once for the collection and stopped after it. The
 ''' program's queues and settings are kept in the test folder, not the user's.
 ''' </summary>
 Public Class StandIns
@@ -20,7 +20,8 @@ Public Class StandIns
         Directory.CreateDirectory(Folder)
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Path.Combine(Folder, "config"))
         Environment.SetEnvironmentVariable("XDG_DATA_HOME", Path.Combine(Folder, "data"))
-        File.WriteAllText(Path.Combine(Folder, "accounts.txt"), "demo:secret" & vbLf)
+        File.WriteAllText(Path.Combine(Folder, "accounts.txt"), "demo:secret" & vbLf & "tester:letmein" & vbLf)
+        File.WriteAllText(Path.Combine(Folder, "folders.txt"), "demo:7:Holiday photos" & vbLf & "demo:8:Work" & vbLf)
         SetVersion("1.0.0", "1")
 
         SignIn = New Stubs.SignInServer(Path.Combine(Folder, "accounts.txt"))

@@ -53,6 +53,45 @@ Public Class UploadTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Acts on the next upload dialog: chooses the folder at index (when there is one), presses OK
+    ''' and returns the folder names it listed.
+    ''' </summary>
+    Private Shared Function ChooseFolderLater(ByVal index As Integer) As Threading.Tasks.Task(Of String)
+        Return StandIns.OnDialog(Of WelnoRix.UploadDialog)(Function(dialog)
+                                                                Dim folders As ComboBox = dialog.Controls.OfType(Of ComboBox)().Single()
+                                                                Dim names As String = String.Join("|", folders.Items.Cast(Of DictionaryEntry)().Select(Function(f) CStr(f.Key)))
+                                                                If index < folders.Items.Count Then folders.SelectedIndex = index
+                                                                CType(dialog.AcceptButton, Button).PerformClick()
+                                                                Return names
+                                                            End Function)
+    End Function
+
+    <Fact>
+    Public Sub UploadGoesIntoTheFolderChosenInTheDialog()
+        Dim form As WelnoRix.MainForm = StandIns.ShowMainForm(True)
+        Try
+            Dim chosen = ChooseFolderLater(2)
+            form.AddUpload(New FileInfo(StandIns.RandomFile("work.bin", 5000)))
+            Assert.Equal("|Holiday photos|Work", chosen.Result)
+            Dim upload As WelnoRix.UploadFile = WelnoRix.Main.uploadManager.Files.Cast(Of WelnoRix.UploadFile)().Last()
+            Assert.True(StandIns.WaitFor(Function() upload.Status = WelnoRix.TransferFile.FileStatus.Complete))
+            Assert.Equal(8L, StandIns.Upload.StoredFolderID(upload.FileID))
+
+            ' An account without folders is offered only the blank entry, which uploads to 0.
+            WelnoRix.Main.user.Authenticate("tester", "letmein")
+            Assert.True(StandIns.WaitFor(Function() WelnoRix.Main.user.Authenticated))
+            chosen = ChooseFolderLater(1)
+            form.AddUpload(New FileInfo(StandIns.RandomFile("loose.bin", 5000)))
+            Assert.Equal("", chosen.Result)
+            upload = WelnoRix.Main.uploadManager.Files.Cast(Of WelnoRix.UploadFile)().Last()
+            Assert.True(StandIns.WaitFor(Function() upload.FileID IsNot Nothing))
+            Assert.Equal(0L, StandIns.Upload.StoredFolderID(upload.FileID))
+        Finally
+            form.CloseImmediately()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub PausedUploadResumesFromWhatTheServerHolds()
         Dim form As WelnoRix.MainForm = StandIns.ShowMainForm(True)
