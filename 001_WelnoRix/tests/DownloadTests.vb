@@ -114,14 +114,8 @@ Public Class DownloadTests
         Dim form As WelnoRix.MainForm = StandIns.ShowMainForm(True)
         Dim manager As WelnoRix.DownloadManager = WelnoRix.Main.downloadManager
         Try
-            manager.TransferLimit = 16 * 1024
-            ' As after a Save in Settings: the idle manager takes the base throttle first.
-            Assert.True(StandIns.WaitFor(Function() manager.Throttle = 1))
             StandIns.RandomFile(Path.Combine("source", "limited.bin"), 6000000)
-            Dim download As WelnoRix.DownloadFile = manager.CreateDownload(New Uri("http://127.0.0.1:17080/source/limited.bin"), Nothing, NewFolder())
-            Assert.True(StandIns.WaitFor(Function() download.Status = WelnoRix.TransferFile.FileStatus.Transferring))
-            Assert.InRange(StandIns.AverageRate(download, 10), manager.TransferLimit / 1.5, manager.TransferLimit * 1.5)
-            manager.RemoveFile(download)
+            StandIns.AssertKeepsToLimit(manager, Function() manager.CreateDownload(New Uri("http://127.0.0.1:17080/source/limited.bin"), Nothing, NewFolder()))
         Finally
             manager.TransferLimit = -1
             StandIns.SignIn.SetPremium("demo", False)

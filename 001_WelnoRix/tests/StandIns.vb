@@ -57,16 +57,23 @@ Public Class StandIns
     End Function
 
     ''' <summary>
-    ''' The transfer's average rate in bytes a second over seconds, taken after three seconds in
-    ''' which the manager's throttle settles.
+    ''' Sets a 16 KB/s limit on the idle manager, as a Save in Settings does, starts the transfer
+    ''' and asserts that its average rate over 10 seconds, after three in which the throttle
+    ''' settles, is within 1.5 times the limit; then removes the transfer.
     ''' </summary>
-    Public Shared Function AverageRate(ByVal file As WelnoRix.TransferFile, ByVal seconds As Integer) As Double
+    Public Shared Sub AssertKeepsToLimit(ByVal manager As WelnoRix.TransferManager, ByVal start As Func(Of WelnoRix.TransferFile))
+        manager.TransferLimit = 16 * 1024
+        Assert.True(WaitFor(Function() manager.Throttle = 1))
+        Dim file As WelnoRix.TransferFile = start()
+        Assert.True(WaitFor(Function() file.Status = WelnoRix.TransferFile.FileStatus.Transferring))
         WaitFor(Function() False, 3)
         Dim first As Long = file.BytesTransferred
         Dim started As Date = Date.Now
-        WaitFor(Function() False, seconds)
-        Return (file.BytesTransferred - first) / (Date.Now - started).TotalSeconds
-    End Function
+        WaitFor(Function() False, 10)
+        Dim rate As Double = (file.BytesTransferred - first) / (Date.Now - started).TotalSeconds
+        Assert.InRange(rate, manager.TransferLimit / 1.5, manager.TransferLimit * 1.5)
+        manager.RemoveFile(file)
+    End Sub
 
     ''' <summary>
     ''' Shows the main window as the program starts it, logged in as demo when login is True.

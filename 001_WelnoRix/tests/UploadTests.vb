@@ -126,13 +126,7 @@ Public Class UploadTests
         Dim form As WelnoRix.MainForm = StandIns.ShowMainForm(True)
         Dim manager As WelnoRix.UploadManager = WelnoRix.Main.uploadManager
         Try
-            manager.TransferLimit = 16 * 1024
-            ' As after a Save in Settings: the idle manager takes the base throttle first.
-            Assert.True(StandIns.WaitFor(Function() manager.Throttle = 1))
-            Dim upload As WelnoRix.UploadFile = manager.CreateUpload(StandIns.RandomFile("limited.bin", 6000000), Nothing, Nothing, Nothing, 0)
-            Assert.True(StandIns.WaitFor(Function() upload.Status = WelnoRix.TransferFile.FileStatus.Transferring))
-            Assert.InRange(StandIns.AverageRate(upload, 10), manager.TransferLimit / 1.5, manager.TransferLimit * 1.5)
-            manager.RemoveFile(upload)
+            StandIns.AssertKeepsToLimit(manager, Function() manager.CreateUpload(StandIns.RandomFile("limited.bin", 6000000), Nothing, Nothing, Nothing, 0))
         Finally
             manager.TransferLimit = -1
             form.CloseImmediately()
