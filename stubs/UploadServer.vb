@@ -1,8 +1,8 @@
 ' Stand-in for the upload server that WelnoRix.UploadFile and UploadSegment talk to. It keeps each
-' upload's folder id and its bytes at their offsets, answers "File Status" with the ranges it holds, and once every
-' byte is there reports Complete with the MD5 of the content and copies the finished file to
-' <folder>/files/<hash>/<name>, where the web stand-in serves the upload's URL. What it holds is
-' kept in <folder>/uploads, so an upload can go on after a restart.
+' upload's folder id and its bytes at their offsets, answers "File Status" with the ranges it
+' holds, and once every byte is there reports Complete with the MD5 of the content and copies the
+' finished file to <folder>/files/<hash>/<name>, where the web stand-in serves the upload's URL.
+' What it holds is kept in <folder>/uploads, so an upload can go on after a restart.
 
 ''' <summary>
 ''' Answers "File Start", "File Status" and "Thread Start".
