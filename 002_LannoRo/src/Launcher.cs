@@ -6,6 +6,7 @@ using System.Diagnostics;
 using System.Windows.Forms;
 using System.Text;
 using System.IO;
+using System.Text.RegularExpressions;
 
 namespace LannoRo
 {
@@ -19,7 +20,13 @@ namespace LannoRo
         // Launches the download window
         public void LaunchDownload(string url, string cookies)
         {
-            Launch(@"-d """ + url + @""" -c """ + cookies + @"""");
+            Launch("-d " + Quote(url) + " -c " + Quote(cookies));
+        }
+
+        // Quotes one argument so that it reaches the program whole: a quote is escaped, and the backslashes before it or the closing quote are doubled
+        private static string Quote(string argument)
+        {
+            return "\"" + Regex.Replace(Regex.Replace(argument ?? "", @"(\\*)""", @"$1$1\"""), @"(\\+)$", "$1$1") + "\"";
         }
 
         // Launches App
@@ -65,10 +72,11 @@ namespace LannoRo
 
         private string getPathFromRegistry()
         {
-            RegistryKey key = Registry.CurrentUser.OpenSubKey("Software").OpenSubKey("WelnoRix Turbo");
+            RegistryKey key = Registry.CurrentUser.OpenSubKey(@"Software\WelnoRix Turbo");
             if (key != null)
             {
                 object p = key.GetValue("Application Path");
+                key.Close();
                 if (p != null)
                 {
                     return (string)p;

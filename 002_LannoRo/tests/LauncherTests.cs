@@ -30,10 +30,14 @@ namespace LannoRo.Tests
             key.SetValue("Application Path", folder);
             try
             {
-                new Launcher().LaunchDownload("http://files.example/a b.zip", "sid=1; lang=en");
-                for (int i = 0; i < 100 && !File.Exists(argsFile); i++) Thread.Sleep(50);
-                Thread.Sleep(200);
-                Assert.Equal(new[] { "-d", "http://files.example/a b.zip", "-c", "sid=1; lang=en" }, File.ReadAllLines(argsFile));
+                foreach (string cookies in new[] { "sid=1; lang=en", "sid=1; theme=\"dark blue\"" })
+                {
+                    File.Delete(argsFile);
+                    new Launcher().LaunchDownload("http://files.example/a b.zip", cookies);
+                    for (int i = 0; i < 100 && !File.Exists(argsFile); i++) Thread.Sleep(50);
+                    Thread.Sleep(200);
+                    Assert.Equal(new[] { "-d", "http://files.example/a b.zip", "-c", cookies }, File.ReadAllLines(argsFile));
+                }
             }
             finally
             {
