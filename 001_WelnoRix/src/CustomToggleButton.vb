@@ -55,10 +55,15 @@ Public Class CustomToggleButton
         End Get
     End Property
 
+    Private mBoldFont As Font
     Protected Overrides ReadOnly Property CurrentFont() As System.Drawing.Font
         Get
             If Checked = True Then
-                Return New Font(MyBase.CurrentFont, FontStyle.Bold)
+                ' Made once for the base font, not anew on every redraw.
+                If mBoldFont Is Nothing OrElse mBoldFont.Name <> MyBase.CurrentFont.Name OrElse mBoldFont.Size <> MyBase.CurrentFont.Size Then
+                    mBoldFont = New Font(MyBase.CurrentFont, FontStyle.Bold)
+                End If
+                Return mBoldFont
             End If
             Return MyBase.CurrentFont
         End Get

@@ -27,7 +27,8 @@ Module Dialog
             Else
                 ErrorBox.ShowDialog(parent)
             End If
-            Return ErrorBox.DialogResult
+            ShowError = ErrorBox.DialogResult
+            ErrorBox.Dispose()
 
         Catch ex As Exception
         End Try

@@ -82,7 +82,7 @@ Imports System.Web.HttpUtility
       mFinalFolder = CleanFolderName(folder)
       mFinalFilename = folder & "\" & CleanFileName(filename)
       mTempFilename = Nothing
-      mName = sourceURI.AbsoluteUri
+      If mAutoFilename Then mName = sourceURI.AbsoluteUri
       mCookies = New CookieContainer 'Create new cookie container
       If sourceCookies IsNot Nothing Then
         'Add source cookies
@@ -307,16 +307,18 @@ Imports System.Web.HttpUtility
       If size <= 0 Then Exit Sub
       FileMutex.WaitOne()
       Try
-        BinaryWriter.Seek(CType(offset, Integer), SeekOrigin.Begin)
+        BinaryWriter.BaseStream.Seek(offset, SeekOrigin.Begin)
         BinaryWriter.Write(bytes, 0, CType(size, Integer))
       Catch ex As Exception
+        ' The segment fails rather than count bytes the file does not hold.
+        Throw
       Finally
         FileMutex.ReleaseMutex()
       End Try
     End Sub
 
     ''' <summary>
-    ''' Appends zero bytes from the current end, size minus FileLength of them, under FileMutex.
+    ''' Appends zero bytes from the current end until the file holds size bytes, under FileMutex.
     ''' </summary>
     Public Sub PadFile(ByVal size As Long)
       If size < 1 Then Exit Sub
@@ -326,7 +328,7 @@ Imports System.Web.HttpUtility
           Dim totlen As Long
           Dim alen, ilen, length As Long
           .Seek(0, SeekOrigin.End)
-          totlen = size - FileLength
+          totlen = size - .BaseStream.Length
 
 
           ilen = 0
@@ -369,8 +371,9 @@ Imports System.Web.HttpUtility
   End Sub
 
   Public Sub GoToFolder()
-    ' The folder is taken from the temp name, which always lies in the final file's folder.
-    Dim fi As FileInfo = New FileInfo(mTempFilename)
+    ' The folder is taken from the final name, set when the download is made; the temp name lies
+    ' in the same folder but is only chosen at negotiation.
+    Dim fi As FileInfo = New FileInfo(mFinalFilename)
     If fi.Directory.Exists Then
       Try
         Shell.OpenFolder(fi.Directory.FullName)

@@ -39,7 +39,7 @@ Imports System.Net
         myHttpWebRequest.UserAgent = My.Settings.DownloadUserAgent
         ' The range end is inclusive, so offset 0 with 100 bytes asks for bytes=0-100, which is
         ' 101 bytes.
-        myHttpWebRequest.AddRange(CType(mOffset, Integer), CType(mOffset + mBytes, Integer))
+        myHttpWebRequest.AddRange(mOffset, mOffset + mBytes)
         ' Without keep-alive the connection closes with the response, freeing a slot under the
         ' service point's ConnectionLimit.
         myHttpWebRequest.KeepAlive = False

@@ -74,6 +74,7 @@ Partial Public Class Graph
         g.DrawImage(bgImage, 0, 0, New RectangleF(0, 0, 20, bgImage.Height), GraphicsUnit.Pixel)
         g.DrawImage(bgImage, Width - 20, 0, New RectangleF(bgImage.Width - 20, 0, 20, bgImage.Height), GraphicsUnit.Pixel)
         g.DrawImage(bgImage, New RectangleF(20, 0, Width - 40, bgImage.Height), New RectangleF(20, 0, bgImage.Width - 40, bgImage.Height), GraphicsUnit.Pixel)
+        bgImage.Dispose()
         If maxRate > 0 Then
             Dim lstLine1, lstLine2 As ArrayList
             If mTransferRate(1).Count > mTransferColumns Then lstLine1 = mTransferRate(1).GetRange(Max(0, mTransferRate(0).Count - mTransferColumns), mTransferColumns) Else lstLine1 = mTransferRate(1)
@@ -99,6 +100,7 @@ Partial Public Class Graph
                 Next
             End If
         End If
+        g.Dispose()
 
         mRedraw = False
     End Sub

@@ -74,6 +74,7 @@ Module Main
             Else
                 LogBox.ShowDialog(parent)
             End If
+            LogBox.Dispose()
         Catch e As Exception
         End Try
     End Function
@@ -93,6 +94,7 @@ Module Main
         If ErrorBox.DialogResult = DialogResult.Yes Then
             ReportUnexpectedError(e)
         End If
+        ErrorBox.Dispose()
 
     End Sub
 
@@ -188,13 +190,16 @@ Module Main
 
             dataStream = errorRequest.GetRequestStream()
             dataStream.Write(queryBuffer, 0, queryBuffer.Length)
+            dataStream.Close()
 
             ' The POST completes only when the response is fetched.
             errorResponse = errorRequest.GetResponse()
-            streamReader = New StreamReader(errorResponse.GetResponseStream())
-            readData = streamReader.ReadToEnd()
-
-            errorResponse.Close()
+            Try
+                streamReader = New StreamReader(errorResponse.GetResponseStream())
+                readData = streamReader.ReadToEnd()
+            Finally
+                errorResponse.Close()
+            End Try
 
         Catch x As Exception
             'Nothing we can do if error reporting fails
@@ -212,6 +217,7 @@ Module Main
             Dim regKey As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\WelnoRix Turbo", True)
             If regKey IsNot Nothing Then
                 Dim appPath As Object = regKey.GetValue("Application Path")
+                regKey.Close()
                 If appPath IsNot Nothing Then
                     installPath = appPath.ToString()
                 End If
@@ -271,6 +277,12 @@ Module Main
 
         Dim rememberUser As String = My.Settings.UserActiveUsername
         Dim rememberPw As String = My.Settings.UserActivePassword
+        ' The password is kept protected for this user; one that cannot be read counts as none.
+        Try
+            If rememberPw <> "" Then rememberPw = Text.Encoding.UTF8.GetString(ProtectedData.Unprotect(Convert.FromBase64String(rememberPw), Nothing, DataProtectionScope.CurrentUser))
+        Catch ex As Exception
+            rememberPw = Nothing
+        End Try
 
         My.Forms.MainForm.cmbUsername.Text = rememberUser
 

@@ -497,6 +497,7 @@ Public Class MainForm
             Main.graph.Height = 42
 
             g.DrawImage(Main.graph.Buffer, 400, 35)
+            g.Dispose()
 
         Catch ex As Exception
         End Try
@@ -789,8 +790,10 @@ Public Class MainForm
                 If dialog.ShowDialog = Windows.Forms.DialogResult.OK Then
                     SelectTab(btnTabUploads)
                 End If
+                dialog.Dispose()
             Loop While queuedUploads.Count > 0
         Catch ex As Exception
+            Dialog.ShowError(My.Resources.UnexpectedError, CustomDialog.CustomDialogStyle.OkOnly, Me, ex)
         Finally
             ' Reset in Finally so a failed dialog does not block later uploads.
             showingUpload = False
@@ -930,7 +933,7 @@ Public Class MainForm
 
             ' If the user wishes to remember the password
             If chkRemember.Checked Then
-                My.Settings.UserActivePassword = txtPassword.Text
+                My.Settings.UserActivePassword = Convert.ToBase64String(ProtectedData.Protect(System.Text.Encoding.UTF8.GetBytes(txtPassword.Text), Nothing, DataProtectionScope.CurrentUser))
             Else
                 My.Settings.UserActivePassword = Nothing
                 txtPassword.Text = Nothing
@@ -1054,7 +1057,7 @@ Public Class MainForm
     End Sub
 
     Private Sub btnSDeleteUsernames_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSDeleteUsernames.Click
-        My.Settings.Users.Clear()
+        If My.Settings.Users IsNot Nothing Then My.Settings.Users.Clear()
         cmbUsername.Items.Clear()
         cmbUsername.Text = Nothing
     End Sub

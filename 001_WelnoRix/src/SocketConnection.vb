@@ -18,7 +18,8 @@ Public Class SocketConnection
     Public Function Connect() As Boolean
         Try
             'Just to make sure there isn't residual leftover that somehow doesn't have the socket closed, dispose all and go directly connect
-            If Not mConnected Then
+            If Not Connected Then
+                If mTcpClient IsNot Nothing Then mTcpClient.Close()
                 mConnected = True
                 'Try to open connection
                 mTcpClient = New TcpClient
@@ -36,6 +37,7 @@ Public Class SocketConnection
                 End If
             End If
         Catch ex As Exception
+            If mTcpClient IsNot Nothing Then mTcpClient.Close()
             mNetworkStream = Nothing
             mTcpClient = Nothing
             mConnected = False
@@ -135,9 +137,9 @@ Public Class SocketConnection
                 'Send data off
                 Dim bytes(4096) As Byte
                 Dim nRead As Integer
-                Do
+                Do While mNetworkStream.DataAvailable
                     nRead = mNetworkStream.Read(bytes, 0, bytes.Length)
-                Loop While nRead > 0
+                Loop
                 Return True
             End If
         Catch ex As Exception
@@ -203,7 +205,7 @@ Public Class SocketConnection
                                         If header.Length - 1 >= i Then
                                             dict.Add(header(i).ToLower, values(i))
                                         Else
-                                            dict.Add(header(i).ToLower, values(i))
+                                            dict.Add(i.ToString(), values(i))
                                         End If
                                     Next
                                     listx.Add(dict)

@@ -173,8 +173,8 @@ Imports System.IO
         ElseIf ActiveSegments > SegmentCount Then
             'Decrease active segment count if necessary
             Do While ActiveSegments > SegmentCount
-                ' StopSegment always returns False, so this loop runs once. That one call stops
-                ' every active segment, not just the excess, and marks the file Stopped.
+                ' StopSegment stops one segment and returns False, so one surplus segment is taken
+                ' out per Update; it ends at its next chunk and the file keeps transferring.
                 If Not StopSegment() Then Exit Do
             Loop
         Else
@@ -199,9 +199,9 @@ Imports System.IO
             If segment.Active And TypeOf segment Is TransferSegment Then
                 'Take out a segment
                 DirectCast(segment, TransferSegment).StopTransfer()
+                Exit For
             End If
         Next
-        mStatus = FileStatus.Stopped
         Return False
 
     End Function
@@ -223,7 +223,7 @@ Imports System.IO
         'highest = the highest byte extent to which there are no segments running
         'remaining = number of remaining unscheduled segments
         'extent = the furthest byte reached by any segment
-        Dim bytes, segmentBytes As Integer
+        Dim bytes, segmentBytes As Long
         ' highest is the end of the range covered without gaps from byte 0. remaining is the size
         ' of the first gap after it, or 0 if there is none.
         Dim highest, remaining, extent As Long

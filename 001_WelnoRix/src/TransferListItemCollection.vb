@@ -37,7 +37,14 @@ Public Class TransferListItemCollection
             Return MyBase.List(index)
         End Get
         Set(ByVal value As TransferListItem)
+            Dim previous As TransferListItem = MyBase.List(index)
             MyBase.List(index) = value
+            If mControl Is Nothing = False Then
+                previous.TransferList = Nothing
+                mControl.RemoveItem(previous)
+                value.TransferList = mControl
+                mControl.AddItem(value)
+            End If
         End Set
     End Property
 

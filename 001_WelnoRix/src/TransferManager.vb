@@ -128,15 +128,18 @@ Public MustInherit Class TransferManager
 	''' Removes a file from the session.
 	''' </summary>
 	Public Sub RemoveFile(ByVal file As TransferFile)
-		' One Try covers every step, so steps after a failing one are skipped.
+		' A kill or clean-up that fails does not keep the file in the lists.
 		Try
 			' Complete files are removed without being killed or cleaned up.
 			If Not file.Complete Then
-				file.KillTransfer()
-				file.Cleanup()
+				Try
+					file.KillTransfer()
+					file.Cleanup()
+				Catch ex As Exception
+				End Try
 			End If
 			mFiles.Remove(file)
-			GridRows.Remove(file)
+			GridRows.Remove(file.Control)
 			RemoveFileFromActiveQueue(file)
 			RemoveFileFromPendingQueue(file)
 			mGridControl.Items.Remove(file.Control)
@@ -348,8 +351,11 @@ Public MustInherit Class TransferManager
 			Dim objStream As New System.IO.FileStream(Main.GetApplicationDataPath(mDataFile), IO.FileMode.Open)
 
 			' Try and get the file transfer information
-			objFiles = objDeserialise.Deserialize(objStream)
-			objStream.Close()
+			Try
+				objFiles = objDeserialise.Deserialize(objStream)
+			Finally
+				objStream.Close()
+			End Try
 
 			' Save the info in the files list.
 			' Set the mutex to try and stop other sessions updating during the restart process.
@@ -412,6 +418,7 @@ Public MustInherit Class TransferManager
 			End If
 			mSaveFails += 1
 		Finally
+			If objStream IsNot Nothing Then objStream.Close()
 			' Release the mutex on the save file.
 			mSaveFilesMutex.ReleaseMutex()
 		End Try
@@ -754,8 +761,8 @@ Public MustInherit Class TransferManager
 
 		' Perform context double click options
 		For Each objFile In colFiles
-			' The handlers called here read SelectedFiles themselves, so each one acts on every
-			' selected file.
+			' The handlers called here read SelectedFiles themselves and act on every selected
+			' file, so the first file's kind chooses the one handler that runs.
 			If objFile.Status = TransferFile.FileStatus.Failed Then
 				' Failed to transfer, show the error
 				GridContextErrorClick(sender, e)
@@ -766,6 +773,7 @@ Public MustInherit Class TransferManager
 				' Uploaded to a server, view in browser
 				GridContextGotoURLClick(sender, e)
 			End If
+			Exit For
 		Next
 	End Sub
 

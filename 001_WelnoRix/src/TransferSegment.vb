@@ -80,6 +80,7 @@ Imports System.Net.Sockets
     End Sub
 
     Public Sub Loaded()
+        mMutex = New Mutex
         mActive = False
         mStop = True
     End Sub

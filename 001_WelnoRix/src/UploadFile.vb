@@ -49,8 +49,10 @@ Imports System.Text.RegularExpressions
             If mSocketConnection IsNot Nothing Then
                 mSocketConnection.Connect()
             End If
+        Catch ex As Exception
         Finally
             If mSocketConnection Is Nothing OrElse Not mSocketConnection.Connected Then
+                If mSocketConnection IsNot Nothing Then mSocketConnection.Disconnect(True)
                 mSocketConnection = New SocketConnection(mServerAddress, mServerPort)
                 mSocketConnection.Connect()
             End If
@@ -163,9 +165,9 @@ Imports System.Text.RegularExpressions
 
     Public Overrides Sub NegotiateTransfer()
 
+        Dim conn As New SocketConnection(My.Settings.UploadServerAddress, My.Settings.UploadServerPort)
         Try
 
-            Dim conn As New SocketConnection(My.Settings.UploadServerAddress, My.Settings.UploadServerPort)
             Dim arrFields As String() = New String() {"Email"}
 
             conn.SendLine("Request", "File Start")
@@ -232,6 +234,7 @@ Imports System.Text.RegularExpressions
         Catch ex As Exception
             'unexpected error
             Exception = ex
+            conn.Disconnect(True)
         End Try
 
     End Sub

@@ -110,6 +110,8 @@ Public Class VersionCheck
                     URL = New Uri(My.Resources.VersionDefaultURL)
                 End If
             Catch ex As Exception
+            Finally
+                If versionResponse IsNot Nothing Then versionResponse.Close()
             End Try
         Catch ex As Exception
         Finally

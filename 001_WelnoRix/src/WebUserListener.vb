@@ -13,10 +13,9 @@ Public Class WebUserListener
         Dim InputCollection As New CookieCollection
 
         ' Semicolons become ampersands so cookie-header and query-style separators split alike.
-        ' Only the text between the first and second "=" is kept as the value, so "a=1; b=x=y"
-        ' gives a=1 and b=x.
+        ' The value is everything after the first "=", so "a=1; b=x=y" gives a=1 and b=x=y.
         For Each cookieString As String In cookieSource.Replace(";", "&").Split("&"c)
-            Dim cookiePart() As String = cookieString.Split("="c)
+            Dim cookiePart() As String = cookieString.Split(New Char() {"="c}, 2)
             If cookiePart.Length >= 2 Then
                 cookiePart(0) = cookiePart(0).Trim()
                 cookiePart(1) = cookiePart(1).Trim()

@@ -27,7 +27,8 @@ Public Class AccountTests
             Assert.True(StandIns.WaitFor(Function() form.lblLoggedIn.Text = String.Format(WelnoRix.My.Resources.LoginLoggedIn, "demo")))
             Assert.True(form.tblLogout.Visible)
             Assert.Contains("demo", Settings.Users.Cast(Of String)())
-            Assert.Equal("secret", Settings.UserActivePassword)
+            ' The remembered password is not kept as it was typed
+            Assert.DoesNotContain("secret", Settings.UserActivePassword)
             Assert.False(WelnoRix.Main.user.Premium)
         Finally
             form.CloseImmediately()
@@ -47,6 +48,9 @@ Public Class AccountTests
             Assert.Null(Settings.UserActivePassword)
             Assert.Equal(0, Settings.Users.Count)
             Assert.Equal(0, form.cmbUsername.Items.Count)
+            ' Before any login has stored a list
+            Settings.Users = Nothing
+            form.btnSDeleteUsernames.PerformClick()
         Finally
             Settings.UserAutoLogin = False
             Settings.UserRememberPassword = False
@@ -130,7 +134,7 @@ Public Class AccountTests
         Dim answer As New Threading.Thread(Sub()
                                                  Using client As TcpClient = server.AcceptTcpClient()
                                                      Dim text As String = "Response: Test" & vbCrLf & "Success: yes" & vbCrLf & "Size: 12x" & vbCrLf &
-                                                         "Files: Name,URL;a%20b,http%3A%2F%2Fh%2F1;c,d" & vbCrLf & "Name: x%3Ay" & vbCrLf & "OK" & vbCrLf & "After: 1" & vbCrLf
+                                                         "Files: Name,URL;a%20b,http%3A%2F%2Fh%2F1;c,d,e" & vbCrLf & "Name: x%3Ay" & vbCrLf & "OK" & vbCrLf & "After: 1" & vbCrLf
                                                      Dim bytes As Byte() = System.Text.Encoding.ASCII.GetBytes(text)
                                                      client.GetStream().Write(bytes, 0, bytes.Length)
                                                      Threading.Thread.Sleep(200)
@@ -152,6 +156,25 @@ Public Class AccountTests
             conn.Disconnect(True)
         Finally
             answer.Join()
+            server.Stop()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SocketConnectionConnectsAgainAfterTheServerDropsIt()
+        Dim server As New TcpListener(IPAddress.Loopback, 0)
+        server.Start()
+        Try
+            Dim conn As New WelnoRix.SocketConnection("127.0.0.1", CType(server.LocalEndpoint, IPEndPoint).Port)
+            Dim line As Byte() = Text.Encoding.ASCII.GetBytes("Request: Test" & vbCrLf)
+            Assert.True(conn.Connect())
+            Dim dropped As TcpClient = server.AcceptTcpClient()
+            dropped.Client.LingerState = New LingerOption(True, 0)
+            dropped.Close()
+            Assert.True(StandIns.WaitFor(Function() conn.Send(line) = -1, 5))
+            Assert.Equal(CLng(line.Length), conn.Send(line))
+            server.AcceptTcpClient().Close()
+        Finally
             server.Stop()
         End Try
     End Sub

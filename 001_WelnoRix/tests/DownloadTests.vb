@@ -38,6 +38,9 @@ Public Class DownloadTests
             Threading.Thread.Sleep(2000)
             Assert.Equal(WelnoRix.TransferFile.FileStatus.Queued, download.Status)
             Assert.Empty(Directory.GetFiles(folder))
+            ' Its folder opens before the download has begun
+            WelnoRix.Main.downloadManager.GridControl.SelectedItems = WelnoRix.Main.downloadManager.GridControl.Items
+            WelnoRix.Main.downloadManager.GridContextGotoFolderClick(Nothing, EventArgs.Empty)
         Finally
             form.CloseImmediately()
         End Try

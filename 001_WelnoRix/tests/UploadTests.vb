@@ -100,7 +100,11 @@ Public Class UploadTests
             manager.TransferLimit = 100 * 1024
             Dim fileName As String = StandIns.RandomFile("big.bin", 3000000)
             Dim upload As WelnoRix.UploadFile = manager.CreateUpload(fileName, Nothing, Nothing, Nothing, 0)
-            Assert.True(StandIns.WaitFor(Function() upload.Status = WelnoRix.TransferFile.FileStatus.Transferring AndAlso upload.BytesTransferred > 0))
+            Assert.True(StandIns.WaitFor(Function() upload.Status = WelnoRix.TransferFile.FileStatus.Transferring AndAlso upload.ActiveSegments > 1))
+            ' Fewer connections per file take out the surplus segments, and the upload goes on
+            manager.FileSegmentCount = 1
+            Assert.True(StandIns.WaitFor(Function() upload.ActiveSegments = 1))
+            Assert.Equal(WelnoRix.TransferFile.FileStatus.Transferring, upload.Status)
 
             Dim menu As String() = MenuTexts(manager, upload)
             Assert.Contains(WelnoRix.My.Resources.TransferContextPause, menu)
@@ -117,6 +121,7 @@ Public Class UploadTests
             Assert.Equal(File.ReadAllBytes(fileName), StandIns.Upload.StoredBytes(upload.FileID))
         Finally
             manager.TransferLimit = -1
+            manager.FileSegmentCount = WelnoRix.My.MySettings.Default.UploadFileSegmentCount
             form.CloseImmediately()
         End Try
     End Sub

@@ -23,7 +23,7 @@ Public Class WebUserListenerTests
             Dim cookies As Net.CookieCollection = download.Cookies.GetCookies(url)
             Assert.Equal("42", cookies("sid").Value)
             Assert.Equal("en", cookies("lang").Value)
-            Assert.Equal("x", cookies("theme").Value)
+            Assert.Equal("x=y", cookies("theme").Value)
         Finally
             WelnoRix.My.MySettings.Default.DownloadFolder = ""
             StandIns.SignIn.SetPremium("demo", False)
