@@ -1057,7 +1057,7 @@ Public Class MainForm
     End Sub
 
     Private Sub btnSDeleteUsernames_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSDeleteUsernames.Click
-        If My.Settings.Users IsNot Nothing Then My.Settings.Users.Clear()
+        My.Settings.Users.Clear()
         cmbUsername.Items.Clear()
         cmbUsername.Text = Nothing
     End Sub

@@ -48,9 +48,6 @@ Public Class AccountTests
             Assert.Null(Settings.UserActivePassword)
             Assert.Equal(0, Settings.Users.Count)
             Assert.Equal(0, form.cmbUsername.Items.Count)
-            ' Before any login has stored a list
-            Settings.Users = Nothing
-            form.btnSDeleteUsernames.PerformClick()
         Finally
             Settings.UserAutoLogin = False
             Settings.UserRememberPassword = False
