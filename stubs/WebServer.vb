@@ -117,9 +117,9 @@ Public Class WebServer
             response.StatusCode = 404
             Exit Sub
         End If
-        Dim content As Byte() = File.ReadAllBytes(fileName)
+        Dim length As Long = New FileInfo(fileName).Length
         Dim first As Long = 0
-        Dim last As Long = content.Length - 1
+        Dim last As Long = length - 1
         Dim range As String = request.Headers("Range")
         If range IsNot Nothing AndAlso range.StartsWith("bytes=") Then
             Dim bounds As String() = range.Substring(6).Split("-"c)
@@ -127,21 +127,31 @@ Public Class WebServer
             If bounds(1) <> "" Then last = Math.Min(last, CLng(bounds(1)))
             If first > last Then
                 response.StatusCode = 416
-                response.AddHeader("Content-Range", "bytes */" & content.Length)
+                response.AddHeader("Content-Range", "bytes */" & length)
                 Exit Sub
             End If
             response.StatusCode = 206
-            response.AddHeader("Content-Range", "bytes " & first & "-" & last & "/" & content.Length)
+            response.AddHeader("Content-Range", "bytes " & first & "-" & last & "/" & length)
         End If
         response.AddHeader("Accept-Ranges", "bytes")
         response.AddHeader("Content-Disposition", "attachment; filename=""" & Path.GetFileName(fileName) & """")
         response.ContentType = "application/octet-stream"
         response.ContentLength64 = last - first + 1
-        Try
-            response.OutputStream.Write(content, CInt(first), CInt(last - first + 1))
-        Catch ex As Exception
-            ' The client closed the connection, as a paused download does.
-        End Try
+        ' Read from the file as it is sent, so a source of any size can be served.
+        Using source As FileStream = File.OpenRead(fileName)
+            Try
+                source.Seek(first, SeekOrigin.Begin)
+                Dim buffer(65535) As Byte
+                Dim left As Long = last - first + 1
+                While left > 0
+                    Dim count As Integer = source.Read(buffer, 0, CInt(Math.Min(buffer.Length, left)))
+                    response.OutputStream.Write(buffer, 0, count)
+                    left -= count
+                End While
+            Catch ex As Exception
+                ' The client closed the connection, as a paused download does.
+            End Try
+        End Using
     End Sub
 
 End Class

@@ -111,6 +111,53 @@ Public Class DownloadTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' A 3 GB source in four segments of 768 MB: the fourth ends and the fifth starts past 2 GB.
+    ''' The marker lies 1 MB into the fifth.
+    ''' </summary>
+    <Fact>
+    Public Sub SegmentsPastTwoGigabytesAreFetchedAndWritten()
+        StandIns.SignIn.SetPremium("demo", True)
+        Dim form As WelnoRix.MainForm = StandIns.ShowMainForm(True)
+        Dim manager As WelnoRix.DownloadManager = WelnoRix.Main.downloadManager
+        Dim settings As WelnoRix.My.MySettings = WelnoRix.My.MySettings.Default
+        Dim maxSize As Long = settings.TransferFileSegmentMaxSize
+        Dim source As String = Path.Combine(StandIns.Folder, "source", "large.bin")
+        Dim size As Long = 3L * 1024 * 1024 * 1024
+        Dim fifth As Long = settings.UploadFileFirstSegmentSize + 3 * (size \ 4) + 1024 * 1024
+        Dim marker(65535) As Byte
+        Call New Random(3).NextBytes(marker)
+        Using stream As New FileStream(source, FileMode.Create)
+            stream.SetLength(size)
+            stream.Seek(fifth, SeekOrigin.Begin)
+            stream.Write(marker, 0, marker.Length)
+        End Using
+        Dim download As WelnoRix.DownloadFile = Nothing
+        Try
+            settings("TransferFileSegmentMaxSize") = 1024L * 1024 * 1024
+            Dim folder As String = NewFolder()
+            download = manager.CreateDownload(New Uri("http://127.0.0.1:17080/source/large.bin"), Nothing, folder)
+            Dim written(marker.Length - 1) As Byte
+            Assert.True(StandIns.WaitFor(Function()
+                                             Dim parts As String() = Directory.GetFiles(folder, "*.part")
+                                             If parts.Length = 0 OrElse New FileInfo(parts(0)).Length < fifth + marker.Length Then Return False
+                                             Using part As New FileStream(parts(0), FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
+                                                 part.Seek(fifth, SeekOrigin.Begin)
+                                                 part.Read(written, 0, written.Length)
+                                             End Using
+                                             Return written.SequenceEqual(marker)
+                                         End Function, 90))
+            Assert.Null(download.Exception)
+            Assert.Equal(WelnoRix.TransferFile.FileStatus.Transferring, download.Status)
+        Finally
+            If download IsNot Nothing Then manager.RemoveFile(download)
+            File.Delete(source)
+            settings("TransferFileSegmentMaxSize") = maxSize
+            StandIns.SignIn.SetPremium("demo", False)
+            form.CloseImmediately()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub DownloadKeepsToItsTransferLimit()
         StandIns.SignIn.SetPremium("demo", True)
