@@ -64,10 +64,7 @@ Public Class TransferListItem
             Return mMessage
         End Get
         Set(ByVal value As String)
-            If mMessage <> value Then
-                mMessage = value
-                Invalidate()
-            End If
+            SetValue(mMessage, value)
         End Set
     End Property
 
@@ -76,10 +73,7 @@ Public Class TransferListItem
             Return mFileStatus
         End Get
         Set(ByVal value As TransferFile.FileStatus)
-            If mFileStatus <> value Then
-                mFileStatus = value
-                Invalidate()
-            End If
+            SetValue(mFileStatus, value)
         End Set
     End Property
 
@@ -106,10 +100,7 @@ Public Class TransferListItem
             Return mPriority
         End Get
         Set(ByVal value As Integer)
-            If mPriority <> value Then
-                mPriority = value
-                Invalidate()
-            End If
+            SetValue(mPriority, value)
         End Set
     End Property
 
@@ -152,8 +143,11 @@ Public Class TransferListItem
         End Set
     End Property
 
-    Private Sub SetValue(ByRef field As Long, ByVal value As Long)
-        If field <> value Then
+    ''' <summary>
+    ''' Stores a shown value and repaints the row when it changed.
+    ''' </summary>
+    Private Sub SetValue(Of T)(ByRef field As T, ByVal value As T)
+        If Not Collections.Generic.EqualityComparer(Of T).Default.Equals(field, value) Then
             field = value
             Invalidate()
         End If
@@ -192,12 +186,15 @@ Public Class TransferListItem
 
         ' Progress bar
         g.FillRectangle(Brushes.Gainsboro, 8, 22, barWidth, 10)
+        Dim done As Integer = 0
         If mBytes > 0 Then
-            Dim done As Integer = CInt(barWidth * Math.Min(1, mBytesTransferred / mBytes))
-            g.FillRectangle(New SolidBrush(Color.FromArgb(95, 179, 224)), 8, 22, done, 10)
+            done = CInt(barWidth * Math.Min(1, mBytesTransferred / mBytes))
         ElseIf mFileStatus = TransferFile.FileStatus.Complete Then
-            g.FillRectangle(New SolidBrush(Color.FromArgb(95, 179, 224)), 8, 22, barWidth, 10)
+            done = barWidth
         End If
+        Using barBrush As New SolidBrush(Color.FromArgb(95, 179, 224))
+            g.FillRectangle(barBrush, 8, 22, done, 10)
+        End Using
         g.DrawRectangle(Pens.Gray, 8, 22, barWidth, 10)
 
         ' Status, bytes, rate and time left beside the bar
