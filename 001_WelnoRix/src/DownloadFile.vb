@@ -78,7 +78,6 @@ Imports System.Web.HttpUtility
         mName = filename 'If user specified a name (no-autoname) then use this name as the display name
       End If
 
-      Dim notAllowedChars As Char() = IO.Path.GetInvalidPathChars()
       mFinalFolder = CleanFolderName(folder)
       mFinalFilename = folder & "\" & CleanFileName(filename)
       mTempFilename = Nothing
@@ -326,7 +325,7 @@ Imports System.Web.HttpUtility
       Try
         With BinaryWriter
           Dim totlen As Long
-          Dim alen, ilen, length As Long
+          Dim ilen, length As Long
           .Seek(0, SeekOrigin.End)
           totlen = size - .BaseStream.Length
 

@@ -136,9 +136,8 @@ Public Class SocketConnection
             If Connected Then
                 'Send data off
                 Dim bytes(4096) As Byte
-                Dim nRead As Integer
                 Do While mNetworkStream.DataAvailable
-                    nRead = mNetworkStream.Read(bytes, 0, bytes.Length)
+                    mNetworkStream.Read(bytes, 0, bytes.Length)
                 Loop
                 Return True
             End If

@@ -682,7 +682,6 @@ Imports System.IO
         'Check through each segment
         For Each segment As ITransferSegment In mSegments
             If segment.BytesTransferred > 0 AndAlso highestMap < segment.Offset + segment.BytesTransferred Then
-                Dim i As Long = Math.Max(highestMap, segment.Offset)
                 highestMap = segment.Offset + segment.BytesTransferred
             End If
         Next

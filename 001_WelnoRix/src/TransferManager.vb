@@ -155,7 +155,6 @@ Public MustInherit Class TransferManager
 		Dim lngFile As Integer
 		Dim lngBytesTransferred As Long = 0
 		Dim lngAvailableSegments As Integer
-		Dim intFirst As Integer = 0
 		Dim objFile As TransferFile
 		Dim lngTransferred As Long
 		Dim intNewSegCount As Integer
@@ -209,8 +208,6 @@ Public MustInherit Class TransferManager
 
 		' Start new transfers if needed and able.
 		If mPendingFiles.Count > 0 AndAlso lngAvailableSegments > 0 Then
-			Dim lngStartTime As Date = Date.Now
-
 			' Make sure that the extra files are in the correct order.
 			If mFilesMutex.WaitOne(100, False) Then
 				' The wait times out after 100 ms. If the mutex is not acquired, files start in

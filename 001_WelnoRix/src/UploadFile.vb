@@ -98,8 +98,6 @@ Imports System.Text.RegularExpressions
 
 
                 Dim complete As Boolean = conn.ReadLineBoolean("Complete")
-                Dim size As Long = conn.ReadLineLong("Size")
-                Dim fileMD5 As String = conn.ReadLineString("MD5")
                 Dim hash As String = conn.ReadLineString("Hash")
                 Dim serverFileName As String = conn.ReadLineString("Filename")
                 Dim threads As ArrayList = conn.ReadLineArray("Threads")

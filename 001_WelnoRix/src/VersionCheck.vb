@@ -33,7 +33,6 @@ Public Class VersionCheck
 
             Dim versionRequest As System.Net.HttpWebRequest = Nothing
             Dim versionResponse As System.Net.WebResponse = Nothing
-            Dim dataStream As IO.Stream = Nothing
             Dim streamReader As IO.StreamReader = Nothing
             Dim readData As String = Nothing
             Dim queryURL As Uri = Nothing
