@@ -60,17 +60,15 @@ Module Dialog
             Main.downloadManager = Nothing
         End Try
 
-        Dim tmp As DialogResult
         Dim dialogStyle As CustomDialog.CustomDialogStyle
         If tryAgain Then
             dialogStyle = CustomDialog.CustomDialogStyle.RetryExitReport
         Else
             dialogStyle = CustomDialog.CustomDialogStyle.ExitReport
         End If
-        tmp = ShowError(message, dialogStyle, Nothing, e)
         ' Retry rebuilds the managers. Cancel exits, and OK reports and then exits; both skip the
         ' exit prompt.
-        Select Case tmp
+        Select Case ShowError(message, dialogStyle, Nothing, e)
             Case DialogResult.Retry
                 StartManagers()
             Case DialogResult.Cancel

@@ -184,7 +184,7 @@ Imports System.Web.HttpUtility
         If mAutoFilename AndAlso filename IsNot Nothing Then
           filename = CleanFileName(filename)
           If filename <> "" Then
-            mFinalFilename = Path.Combine(mFinalFolder, filename).ToString
+            mFinalFilename = Path.Combine(mFinalFolder, filename)
             mName = filename 'set the display name to the filename
           End If
         End If

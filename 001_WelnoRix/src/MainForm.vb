@@ -739,7 +739,7 @@ Public Class MainForm
         ' True when no download dialog is alive. If one is already open, for example when another
         ' launch forwards URLs while it is modal, the new URLs are loaded into it and it is
         ' neither shown again nor released here.
-        Dim needsDialog As Boolean = Not (Not downloadDialog Is Nothing AndAlso Not downloadDialog.IsDisposed)
+        Dim needsDialog As Boolean = downloadDialog Is Nothing OrElse downloadDialog.IsDisposed
         Try
 
             If needsDialog Then

@@ -9,8 +9,8 @@
     End Sub
 
     Public Sub LoadSettings()
-        FileSegmentCount = CInt(My.Settings.UploadFileSegmentCount)
-        SegmentCount = CInt(My.Settings.UploadSegmentCount)
+        FileSegmentCount = My.Settings.UploadFileSegmentCount
+        SegmentCount = My.Settings.UploadSegmentCount
         TransferLimit = My.Settings.UploadTransferLimit
     End Sub
 

@@ -77,7 +77,7 @@ Imports System.Threading
 
 
                     If (response IsNot Nothing) AndAlso (response.ToLower() = "thread start") Then
-                        If (success) And (success <> False) Then
+                        If success Then
                             mComplete = True
                             mTransferFile.SegmentSuccess(Me)
                         ElseIf errorNo > 0 Then
