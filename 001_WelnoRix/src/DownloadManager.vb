@@ -124,22 +124,22 @@ Imports System.Threading
   Public Overrides Sub GridContextDetailsClick(ByVal sender As Object, ByVal e As System.EventArgs)
     'Retrieve selected file and show the results
     Dim files As ArrayList = Me.SelectedFiles
-    Dim sb As String = Nothing
+    Dim result As String = Nothing
 
     ' Failed and Killed both report as failed, and any other status reports as incomplete.
     For Each file As DownloadFile In files
-      sb += file.Name & " - "
+      result += file.Name & " - "
       If file.Status = TransferFile.FileStatus.Complete Then
-        sb += My.Resources.TransferComplete & vbCrLf
-        sb += file.SavedName & vbCrLf
+        result += My.Resources.TransferComplete & vbCrLf
+        result += file.SavedName & vbCrLf
       ElseIf file.Status = TransferFile.FileStatus.Failed Or file.Status = TransferFile.FileStatus.Killed Then
-        sb += My.Resources.TransferFailed & vbCrLf
+        result += My.Resources.TransferFailed & vbCrLf
       Else
-        sb += My.Resources.TransferIncomplete & vbCrLf
+        result += My.Resources.TransferIncomplete & vbCrLf
       End If
-      sb += vbCrLf
+      result += vbCrLf
     Next
-    Main.ShowLog(sb, MainForm)
+    Main.ShowLog(result, MainForm)
   End Sub
 
   Public ReadOnly Property FileNameMutex() As Mutex

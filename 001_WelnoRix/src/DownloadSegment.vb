@@ -33,7 +33,7 @@ Imports System.Net
       Dim bReader As BinaryReader = Nothing
       Try
         Dim value As String
-        Dim ich, intStart As Integer
+        Dim intEnd, intStart As Integer
 
         myHttpWebRequest = DirectCast(WebRequest.Create(CType(mTransferFile, DownloadFile).DownloadURI), HttpWebRequest)
         myHttpWebRequest.UserAgent = My.Settings.DownloadUserAgent
@@ -112,11 +112,11 @@ Imports System.Net
                 ' Adding 9 skips "filename=". A missing "filename" gives -1 + 9 = 8, so a value
                 ' above 8 means found. For example, 'attachment; filename="a.zip"' yields a.zip.
                 intStart = value.ToLower.IndexOf("filename") + 9
-                ich = value.ToLower.IndexOf(";", intStart)
+                intEnd = value.ToLower.IndexOf(";", intStart)
                 mResponseFilename = Nothing
                 If intStart > 8 Then
-                  If ich > 0 Then
-                    value = value.Substring(intStart, ich - intStart)
+                  If intEnd > 0 Then
+                    value = value.Substring(intStart, intEnd - intStart)
                   Else
                     value = value.Substring(intStart)
                   End If

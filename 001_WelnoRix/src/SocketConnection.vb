@@ -184,7 +184,7 @@ Public Class SocketConnection
                         Dim lines As String() = value.Split(";")
                         Dim header As String() = New String() {}
                         Dim bHeader As Boolean = True
-                        Dim listx As New ArrayList
+                        Dim rows As New ArrayList
 
                         For Each line As String In lines
                             If Not line = "" Then
@@ -207,12 +207,12 @@ Public Class SocketConnection
                                             dict.Add(i.ToString(), values(i))
                                         End If
                                     Next
-                                    listx.Add(dict)
+                                    rows.Add(dict)
                                 End If
                             End If
                         Next
                         mRead.Remove(name.ToLower)
-                        mRead.Add(name.ToLower, listx)
+                        mRead.Add(name.ToLower, rows)
 
                     ElseIf sLine.Trim.ToLower.Equals("ok") Then
                         'Keyword OK, we are done

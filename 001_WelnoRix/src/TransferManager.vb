@@ -65,9 +65,9 @@ Public MustInherit Class TransferManager
 		For lngFile = 0 To mFiles.Count - 1
 			' Each file has its own Try, so one failing file does not stop the rest.
 			Try
-				Dim mfile As TransferFile = mFiles.Item(lngFile)
-				If (mfile Is Nothing) Then Continue For
-				mfile.StartTransfer()
+				Dim theFile As TransferFile = mFiles.Item(lngFile)
+				If (theFile Is Nothing) Then Continue For
+				theFile.StartTransfer()
 			Catch
 				' Do nothing
 			End Try
@@ -83,9 +83,9 @@ Public MustInherit Class TransferManager
 		' Stop all files
 		For lngFile = 0 To mFiles.Count - 1
 			Try
-				Dim mfile As TransferFile = mFiles.Item(lngFile)
-				If (mfile Is Nothing) Then Continue For
-				mfile.StopTransfer()
+				Dim theFile As TransferFile = mFiles.Item(lngFile)
+				If (theFile Is Nothing) Then Continue For
+				theFile.StopTransfer()
 			Catch
 				' Do nothing
 			End Try

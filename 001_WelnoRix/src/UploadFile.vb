@@ -200,10 +200,10 @@ Imports System.Text.RegularExpressions
                     mFileID = newFileID
                     mPassKey = newPassKey
 
-                    Dim temps As String() = serverAddr.Split(":"c)
-                    If temps.Length > 1 Then
-                        mServerAddress = temps(0)
-                        mServerPort = CInt(temps(1))
+                    Dim addressParts As String() = serverAddr.Split(":"c)
+                    If addressParts.Length > 1 Then
+                        mServerAddress = addressParts(0)
+                        mServerPort = CInt(addressParts(1))
                     Else
                         mServerAddress = serverAddr
                     End If

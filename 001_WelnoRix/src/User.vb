@@ -63,7 +63,7 @@ Public Class User
             mMutex.ReleaseMutex()
         End Try
 
-        Dim scHTTP As New SocketConnection(My.Settings.UserServerAddress, My.Settings.UserServerPort)
+        Dim conn As New SocketConnection(My.Settings.UserServerAddress, My.Settings.UserServerPort)
         Dim response As String = Nothing
         Dim success As Boolean = False
         'Request Authentication
@@ -73,15 +73,15 @@ Public Class User
             Do
                 result = DialogResult.None
                 'while there is no normal response and user doesn't want it to stop
-                scHTTP.SendLine("Request", "Authenticate")
-                scHTTP.SendLine("Username", mUserName)
-                scHTTP.SendLine("Password", mPassword)
-                scHTTP.SendLine("Update", CStr(IIf(bUpdate, "1", "0")))
-                scHTTP.SendDone()
-                scHTTP.ReadAll()
-                scHTTP.Disconnect()
-                response = scHTTP.ReadLineString("Response")
-                success = scHTTP.ReadLineBoolean("Success")
+                conn.SendLine("Request", "Authenticate")
+                conn.SendLine("Username", mUserName)
+                conn.SendLine("Password", mPassword)
+                conn.SendLine("Update", CStr(IIf(bUpdate, "1", "0")))
+                conn.SendDone()
+                conn.ReadAll()
+                conn.Disconnect()
+                response = conn.ReadLineString("Response")
+                success = conn.ReadLineBoolean("Success")
 
                 If Not silent Then
                     'User is interested in handling case manually
@@ -115,9 +115,9 @@ Public Class User
 
                 If mAuthenticated Then
                     'Get files and other variables as told by the server
-                    mFiles = scHTTP.ReadLineArray("Files")
-                    mFolders = scHTTP.ReadLineArray("Folders")
-                    Dim sType As String = scHTTP.ReadLineString("Type")
+                    mFiles = conn.ReadLineArray("Files")
+                    mFolders = conn.ReadLineArray("Folders")
+                    Dim sType As String = conn.ReadLineString("Type")
                     mPremium = (Not sType Is Nothing AndAlso sType.ToLower = "premium")
                 End If
             End If
