@@ -33,7 +33,7 @@
         End Set
     End Property
 
-    Public Shadows Property Bytes() As Long Implements ITransferSegment.Bytes
+    Public Property Bytes() As Long Implements ITransferSegment.Bytes
         Get
             Return mBytes
         End Get
